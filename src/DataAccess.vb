@@ -4,6 +4,9 @@ Imports System.Data.SQLite
 Imports System.Web.Script.Serialization
 Imports System.Net
 
+' In a namespace of its own (imported project-wide), so that the plain name dataAccess in the
+' program's files means the global in PlumGlobals, not this type.
+Namespace DataStore
 Public Class DataAccess
     Inherits Object
 
@@ -1770,3 +1773,4 @@ Public Class DataAccess
 
 
 End Class
+End Namespace

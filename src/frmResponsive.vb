@@ -369,6 +369,12 @@ Public Class frmResponsive
     End Function
 
     Private Sub ToolStripMenuItem6_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem6.Click
+        saveQuickScreenShot()
+    End Sub
+
+    Private Sub ToolStripMenuItem5_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem5.Click
+        Dim sfd As New SaveFileDialog With {.Filter = "PNG Image (*.png)|*.png", .DefaultExt = "png"}
+        If sfd.ShowDialog() = DialogResult.OK Then saveScreenShot(sfd.FileName)
     End Sub
 
     Private Sub saveScreenShot(ByVal fileName As String, Optional ByVal saveAsThumbNail As Boolean = False)

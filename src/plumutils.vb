@@ -366,7 +366,16 @@ Module plumUtils
             Dim dc2 As IntPtr = memoryGraphics.GetHdc
 
 
-            BitBlt(dc2, 0, 0, web_view.ClientRectangle.Width, web_view.ClientRectangle.Height, dc1, 0, 0, TernaryRasterOperations.SRCCOPY)
+            Try
+                BitBlt(dc2, 0, 0, web_view.ClientRectangle.Width, web_view.ClientRectangle.Height, dc1, 0, 0, TernaryRasterOperations.SRCCOPY)
+            Catch ex As DllNotFoundException
+                ' No gdi32 outside Windows: the control paints itself into the bitmap instead.
+                memoryGraphics.ReleaseHdc(dc2)
+                memoryGraphics.Dispose()
+                web_view.DrawToBitmap(bmp, web_view.ClientRectangle)
+                g.ReleaseHdc(dc1)
+                Return (bmp)
+            End Try
             g.ReleaseHdc(dc1)
             memoryGraphics.ReleaseHdc(dc2)
 

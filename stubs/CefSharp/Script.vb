@@ -1,0 +1,155 @@
+' Stand-in for CefSharp (a renderer that runs only on Windows), written from the program's callers.
+' The little of JavaScript's syntax that the stand-in reads: splitting a script into statements,
+' literal arguments ('...' and "..." strings with backslash escapes, numbers, true, false, null,
+' undefined), and turning those values into strings, truth values and .NET parameter types.
+Namespace CefSharp
+
+    Friend NotInheritable Class Js
+        Private Shared ReadOnly NumberPattern As New Regex("\G-?(?:\d+\.?\d*|\.\d+)(?:[eE][+-]?\d+)?")
+        Private Shared ReadOnly WordPattern As New Regex("\G[A-Za-z_$][\w$]*")
+
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' Splits at each ; that is outside strings, brackets and braces. Each statement comes
+        ''' trimmed, with the line it starts on (from 1).
+        ''' </summary>
+        Public Shared Function SplitStatements(script As String) As List(Of Tuple(Of String, Integer))
+            Dim result As New List(Of Tuple(Of String, Integer))
+            Dim depth As Integer = 0
+            Dim quote As Char = ChrW(0)
+            Dim start As Integer = 0
+            For i As Integer = 0 To script.Length
+                If i = script.Length OrElse (quote = ChrW(0) AndAlso depth <= 0 AndAlso script(i) = ";"c) Then
+                    Dim text As String = script.Substring(start, i - start)
+                    If text.Trim() <> "" Then
+                        Dim first As Integer = start + text.Length - text.TrimStart().Length
+                        Dim line As Integer = script.Take(first).Count(Function(c) c = ChrW(10)) + 1
+                        result.Add(Tuple.Create(text.Trim(), line))
+                    End If
+                    start = i + 1
+                ElseIf quote <> ChrW(0) Then
+                    If script(i) = "\"c Then
+                        i += 1
+                    ElseIf script(i) = quote Then
+                        quote = ChrW(0)
+                    End If
+                Else
+                    Select Case script(i)
+                        Case "'"c, """"c, "`"c
+                            quote = script(i)
+                        Case "("c, "{"c, "["c
+                            depth += 1
+                        Case ")"c, "}"c, "]"c
+                            depth -= 1
+                    End Select
+                End If
+            Next
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' Reads a comma-separated list of literals; False when anything else is there.
+        ''' </summary>
+        Public Shared Function ParseArgs(text As String, ByRef args As List(Of Object)) As Boolean
+            args = New List(Of Object)
+            Dim i As Integer = 0
+            SkipSpace(text, i)
+            If i >= text.Length Then Return True
+            Do
+                Dim value As Object = Nothing
+                If Not ParseLiteral(text, i, value) Then Return False
+                args.Add(value)
+                SkipSpace(text, i)
+                If i >= text.Length Then Return True
+                If text(i) <> ","c Then Return False
+                i += 1
+                SkipSpace(text, i)
+            Loop
+        End Function
+
+        Private Shared Sub SkipSpace(text As String, ByRef i As Integer)
+            Do While i < text.Length AndAlso Char.IsWhiteSpace(text(i))
+                i += 1
+            Loop
+        End Sub
+
+        Private Shared Function ParseLiteral(s As String, ByRef i As Integer, ByRef value As Object) As Boolean
+            Dim q As Char = s(i)
+            If q = "'"c OrElse q = """"c Then
+                Dim sb As New StringBuilder
+                i += 1
+                Do While i < s.Length AndAlso s(i) <> q
+                    If s(i) = "\"c AndAlso i + 1 < s.Length Then
+                        i += 1
+                        Select Case s(i)
+                            Case "n"c : sb.Append(ChrW(10))
+                            Case "r"c : sb.Append(ChrW(13))
+                            Case "t"c : sb.Append(ChrW(9))
+                            Case "u"c
+                                If i + 4 >= s.Length Then Return False
+                                sb.Append(ChrW(Convert.ToInt32(s.Substring(i + 1, 4), 16)))
+                                i += 4
+                            Case Else : sb.Append(s(i))
+                        End Select
+                    Else
+                        sb.Append(s(i))
+                    End If
+                    i += 1
+                Loop
+                If i >= s.Length Then Return False
+                i += 1
+                value = sb.ToString()
+                Return True
+            End If
+            Dim m As Match = NumberPattern.Match(s, i)
+            If m.Success Then
+                value = Double.Parse(m.Value, CultureInfo.InvariantCulture)
+                i += m.Length
+                Return True
+            End If
+            m = WordPattern.Match(s, i)
+            If Not m.Success Then Return False
+            Select Case m.Value
+                Case "true" : value = True
+                Case "false" : value = False
+                Case "null", "undefined" : value = Nothing
+                Case Else : Return False
+            End Select
+            i += m.Length
+            Return True
+        End Function
+
+        Public Shared Function ToJsString(value As Object) As String
+            If value Is Nothing Then Return "null"
+            If TypeOf value Is Boolean Then Return If(CBool(value), "true", "false")
+            If TypeOf value Is Double Then
+                Dim d As Double = CDbl(value)
+                If d = Math.Floor(d) AndAlso Math.Abs(d) < 1.0E+15 Then Return CLng(d).ToString(CultureInfo.InvariantCulture)
+                Return d.ToString("R", CultureInfo.InvariantCulture)
+            End If
+            Return Convert.ToString(value, CultureInfo.InvariantCulture)
+        End Function
+
+        Public Shared Function Truthy(value As Object) As Boolean
+            If value Is Nothing Then Return False
+            If TypeOf value Is Boolean Then Return CBool(value)
+            If TypeOf value Is Double Then Return CDbl(value) <> 0 AndAlso Not Double.IsNaN(CDbl(value))
+            Return ToJsString(value) <> ""
+        End Function
+
+        ''' <summary>
+        ''' Converts a literal to a parameter's type; null becomes the type's default.
+        ''' </summary>
+        Public Shared Function ConvertTo(value As Object, type As Type) As Object
+            If type.IsByRef Then type = type.GetElementType()
+            If value Is Nothing Then Return If(type.IsValueType, Activator.CreateInstance(type), Nothing)
+            If type Is GetType(String) Then Return ToJsString(value)
+            If type.IsInstanceOfType(value) Then Return value
+            If type.IsEnum Then Return [Enum].ToObject(type, Convert.ToInt64(value, CultureInfo.InvariantCulture))
+            Return Convert.ChangeType(value, type, CultureInfo.InvariantCulture)
+        End Function
+    End Class
+
+End Namespace

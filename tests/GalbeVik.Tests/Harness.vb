@@ -1,0 +1,116 @@
+Imports System.Collections.Concurrent
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs each test's body on one UI thread, as the program runs on one, starts the program once
+''' behind its licence gate the way My.Application does, and answers the dialogs a job opens.
+''' </summary>
+Public Module Harness
+    Private ReadOnly _work As New BlockingCollection(Of Action)
+    Private _ui As Thread
+    Private _started As Boolean
+
+    Public Sub OnUI(ByVal body As Action)
+        SyncLock _work
+            If _ui Is Nothing Then
+                _ui = New Thread(AddressOf uiLoop) With {.IsBackground = True}
+                _ui.SetApartmentState(ApartmentState.STA)
+                _ui.Start()
+            End If
+        End SyncLock
+        Dim failure As Exception = Nothing
+        Dim done As New ManualResetEventSlim
+        _work.Add(Sub()
+                      Try
+                          body()
+                      Catch ex As Exception
+                          failure = ex
+                      End Try
+                      done.Set()
+                  End Sub)
+        If Not done.Wait(180000) Then Throw New TimeoutException("the UI thread did not finish")
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
+    Private Sub uiLoop()
+        Do
+            Dim a As Action = Nothing
+            If _work.TryTake(a, 10) Then a()
+            Application.DoEvents()
+        Loop
+    End Sub
+
+    ''' <summary>Lets queued BeginInvoke calls, timers and paints run until cond holds.</summary>
+    Public Function WaitFor(ByVal cond As Func(Of Boolean), Optional ByVal ms As Integer = 5000) As Boolean
+        Dim t As Integer = Environment.TickCount
+        Do
+            Application.DoEvents()
+            If cond() Then Return True
+            Thread.Sleep(5)
+        Loop While Environment.TickCount - t < ms
+        Return cond()
+    End Function
+
+    Public Sub Pump(Optional ByVal ms As Integer = 300)
+        WaitFor(Function() False, ms)
+    End Sub
+
+    ''' <summary>
+    ''' The program up to its main window: the start before the gate, then the routine behind it,
+    ''' then frmMain (the default instance, as My.Application's OnCreateMainForm uses).
+    ''' </summary>
+    Public Function StartApp() As frmMain
+        If Not _started Then
+            _started = True
+            startBeforeGate(New String() {})
+            startBehindGate()
+            Global.GalbeVik.My.MyProject.Forms.frmMain.Show()
+        End If
+        WaitFor(Function() MainUI IsNot Nothing AndAlso MainUI.wv.Address = "ep://main.html" AndAlso Not MainUI.wv.IsLoading)
+        Return Global.GalbeVik.My.MyProject.Forms.frmMain
+    End Function
+
+    ''' <summary>Shows a main-window page and waits for its domReady work.</summary>
+    Public Sub ShowPage(ByVal url As String)
+        MainUI.Navigate(url)
+        WaitFor(Function() MainUI.wv.Address = url AndAlso Not MainUI.wv.IsLoading)
+        Pump(100)
+    End Sub
+
+    Public Function Eval(ByVal script As String) As Object
+        Return MainUI.wv.EvaluateScript(script)
+    End Function
+
+    Public Sub Run(ByVal script As String)
+        MainUI.wv.ExecuteScript(script)
+        Pump(100)
+    End Sub
+
+    ''' <summary>Answers the next modal window (a dialog or a message box) with act.</summary>
+    Public Sub WhenDialog(ByVal act As Action(Of Form))
+        Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form))
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If f.Modal AndAlso Not before.Contains(f) AndAlso f.Visible Then
+                                       t.Stop()
+                                       act(f)
+                                       Return
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+    End Sub
+
+    ''' <summary>The simulators open now, newest last.</summary>
+    Public Function Simulators() As List(Of ISimulator)
+        Return Application.OpenForms.OfType(Of ISimulator).ToList()
+    End Function
+
+    Public Sub CloseSimulators()
+        closeAllSimulators("")
+        Pump(100)
+    End Sub
+End Module
