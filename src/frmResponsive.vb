@@ -378,6 +378,8 @@ Public Class frmResponsive
     End Sub
 
     Private Sub saveScreenShot(ByVal fileName As String, Optional ByVal saveAsThumbNail As Boolean = False)
+        ' GDI+ writes the file itself, outside Mono's path mapping, so the path uses this system's separator.
+        fileName = fileName.Replace("\", IO.Path.DirectorySeparatorChar)
         Dim offsetX As Integer = 0
         Dim offsetY As Integer = 0
         Dim frozenCaption As String = ""

@@ -398,6 +398,8 @@ Public Class iPhone
 #Region "Screenshots"
 
     Private Sub saveScreenShot(ByVal fileName As String, Optional ByVal saveAsThumbNail As Boolean = False)
+        ' GDI+ writes the file itself, outside Mono's path mapping, so the path uses this system's separator.
+        fileName = fileName.Replace("\", IO.Path.DirectorySeparatorChar)
         ' Pending window messages are processed first, so the capture reflects the latest paint.
         My.Application.DoEvents()
         Dim r As Bitmap = plumUtils.getCapture(wv, False)

@@ -34,10 +34,27 @@ Public Module Harness
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
+    Private _bodyStart As Integer = 0
+
     Private Sub uiLoop()
+        ' A dialog that nobody answers would hold the thread for good: after a minute it is closed,
+        ' so that one test fails alone.
+        Dim watchdog As New Windows.Forms.Timer With {.Interval = 1000}
+        AddHandler watchdog.Tick, Sub()
+                                      If _bodyStart <> 0 AndAlso Environment.TickCount - _bodyStart > 60000 Then
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                              If f.Modal Then f.Close()
+                                          Next
+                                      End If
+                                  End Sub
+        watchdog.Start()
         Do
             Dim a As Action = Nothing
-            If _work.TryTake(a, 10) Then a()
+            If _work.TryTake(a, 10) Then
+                _bodyStart = Environment.TickCount
+                a()
+                _bodyStart = 0
+            End If
             Application.DoEvents()
         Loop
     End Sub
@@ -89,7 +106,7 @@ Public Module Harness
     End Sub
 
     ''' <summary>Answers the next modal window (a dialog or a message box) with act.</summary>
-    Public Sub WhenDialog(ByVal act As Action(Of Form))
+    Public Function WhenDialog(ByVal act As Action(Of Form)) As Windows.Forms.Timer
         Dim before As New List(Of Form)(Application.OpenForms.Cast(Of Form))
         Dim t As New Windows.Forms.Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
@@ -102,7 +119,8 @@ Public Module Harness
                                Next
                            End Sub
         t.Start()
-    End Sub
+        Return t
+    End Function
 
     ''' <summary>The simulators open now, newest last.</summary>
     Public Function Simulators() As List(Of ISimulator)
@@ -113,4 +131,67 @@ Public Module Harness
         closeAllSimulators("")
         Pump(100)
     End Sub
+
+    ''' <summary>
+    ''' Launches a device from the home page as its button does, past the one-second guard
+    ''' safeLoadDevice keeps against repeated calls, and waits for its page.
+    ''' </summary>
+    Public Function Launch(ByVal id As Integer) As Form
+        ShowPage("ep://main.html")
+        Pump(1100)
+        Dim before As Integer = Simulators().Count
+        Run("__plumui.loadDevice(" & id & ", 0, 1);")
+        WaitFor(Function() Simulators().Count > before AndAlso Simulators().Last().loaded())
+        Return Simulators().Last().frm
+    End Function
+
+    ''' <summary>The web view inside a window.</summary>
+    Public Function ViewOf(ByVal c As Control) As CefSharp.WinForms.WebView
+        For Each child As Control In c.Controls
+            If TypeOf child Is CefSharp.WinForms.WebView Then Return DirectCast(child, CefSharp.WinForms.WebView)
+            Dim inner As CefSharp.WinForms.WebView = ViewOf(child)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Runs the licence-server stand-in on a free loopback port.</summary>
+    Public Function StartLicenceServer(ByRef port As Integer) As Process
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        port = DirectCast(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LicenseServer.exe") & """ " & port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        p.StandardOutput.ReadLine()
+        Return p
+    End Function
+
+    ''' <summary>Presses the button of a dialog or message box whose caption is text.</summary>
+    Public Sub Press(ByVal f As Form, ByVal text As String)
+        For Each b As Button In f.Controls.OfType(Of Button)()
+            If b.Text.Replace("&", "") = text Then
+                b.PerformClick()
+                Return
+            End If
+        Next
+        f.Close()
+    End Sub
 End Module
+
+''' <summary>A request for SchemeHandler, as the browser hands it one.</summary>
+Public Class PageRequest
+    Implements CefSharp.IRequest
+
+    Public Sub New(ByVal url As String)
+        Me.Url = url
+    End Sub
+
+    Public ReadOnly Property Url As String Implements CefSharp.IRequest.Url
+
+    Public Function GetHeaders() As Dictionary(Of String, String) Implements CefSharp.IRequest.GetHeaders
+        Return New Dictionary(Of String, String)
+    End Function
+
+    Public Sub SetHeaders(ByVal headers As Dictionary(Of String, String)) Implements CefSharp.IRequest.SetHeaders
+    End Sub
+End Class

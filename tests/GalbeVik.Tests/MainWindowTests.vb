@@ -1,0 +1,321 @@
+''' <summary>
+''' The main window's pages (J4, J10 to J17), driven as their buttons' JavaScript drives them.
+''' </summary>
+Public Class MainWindowTests
+
+    <Fact>
+    Public Sub SchemeHandlerServesEmbeddedFilesByExtensionAndNothingForAMissingName()
+        Dim h As New SchemeHandler
+        Dim mime As String = Nothing
+        Dim s As Stream = Nothing
+        For Each c As String() In {({"ep://main.html", "text/html"}), ({"ep://bootstrap.min.css", "text/css"}),
+                                   ({"ep://jquery-1.10.2.min.js", "text/javascript"}), ({"ep://logo_tiny.png", "image/png"}),
+                                   ({"ep://test", "text/html"}), ({"ep://phantomlimb.js", "text/javascript"})}
+            s = Nothing
+            Assert.True(h.ProcessRequest(New PageRequest(c(0)), mime, s), c(0))
+            Assert.Equal(c(1), mime)
+            Assert.NotNull(s)
+        Next
+        s = Nothing
+        Assert.False(h.ProcessRequest(New PageRequest("ep://nothing.html"), mime, s))
+        Assert.Null(s)
+    End Sub
+
+    <Fact>
+    Public Sub HomePageNotesTrialDaysAndAScreenshotFolderReset()
+        OnUI(Sub()
+                 StartApp()
+                 daysLeft = 5
+                 dataAccess.screenShotDir = Path.Combine(Path.GetTempPath(), "gone-" & Guid.NewGuid().ToString())
+                 startBeforeGate(New String() {})
+                 Assert.True(ssDirWasJustReset)
+                 ShowPage("ep://main.html")
+                 Assert.Equal(True, Eval("$('#trialDays').is(':visible')"))
+                 Assert.Contains("5 days", CStr(Eval("$('#trialDetails').html()")))
+                 Assert.Equal(True, Eval("$('#ssDirMsg').is(':visible')"))
+                 Assert.Contains("quick_screen_shots", CStr(Eval("$('#ssDirDetails').text()")))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceSettingsAreShownSavedAndResetToDefaults()
+        OnUI(Sub()
+                 StartApp()
+                 ShowPage("ep://iphonesettings.html")
+                 Assert.Equal("3", CStr(Eval("$('#ua').val()")))
+                 Assert.DoesNotContain("iPad", CStr(Eval("$('#ua').html()")))
+                 Assert.Equal(True, Eval("$('#chkJS').is(':checked')"))
+                 Run("$('#chkJS').prop('checked', false); $('#orient').val('2');")
+                 Run("__plumui.iOSSettingsChanged(4);")
+                 Assert.Equal(True, Eval("$('#changesMsg').is(':visible')"))
+                 Dim d As SimDevice = dataAccess.loadDevice(4)
+                 Assert.False(d.EnableJavaScript)
+                 Assert.Equal(simOrientation.simLandscape, d.InitialOrientation)
+
+                 Run("__plumui.defaultsPrompt();")
+                 Assert.Equal(True, Eval("$('#dialogResetDefaults').is(':visible')"))
+                 Run("__plumui.resetDefaults(4, true);")
+                 d = dataAccess.loadDevice(4)
+                 Assert.True(d.EnableJavaScript)
+                 Assert.Equal(simOrientation.simPortrait, d.InitialOrientation)
+                 Assert.Equal(3, d.UserAgentID)
+                 Assert.Equal(True, Eval("$('#defaultsMsg').is(':visible')"))
+                 Assert.Equal(False, Eval("$('#dialogResetDefaults').is(':visible')"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ResolutionsAreCheckedAddedPickedAndDeleted()
+        OnUI(Sub()
+                 StartApp()
+                 ShowPage("ep://responsivesettings.html")
+                 Run("__plumui.showAddRez();")
+                 Run("$('#rezWidth').val('wide'); $('#rezHeight').val('600');")
+                 Run("__plumui.addRezComplete(true);")
+                 Assert.Equal(True, Eval("$('#invalidDataRez').is(':visible')"))
+                 Run("$('#rezWidth').val('0');")
+                 Run("__plumui.addRezComplete(true);")
+                 Assert.Equal(True, Eval("$('#requiredFieldMissingRez').is(':visible')"))
+                 Run("$('#rezWidth').val('500'); $('#rezNotes').val('tall');")
+                 Run("__plumui.addRezComplete(true);")
+                 Dim r As resolution = dataAccess.loadResolution(dataAccess.ResponsiveRez)
+                 Assert.Equal("500 x 600 tall (custom)", r.ToString())
+                 Assert.Contains("500 x 600 (custom) - tall", CStr(Eval("$('#responsiveRez').html()")))
+                 Assert.Equal(True, Eval("$('#deleteRez').is(':visible')"))
+                 Assert.Equal("Launch 500 x 600", Eval("$('#launchResponsive').text()"))
+
+                 Run("$('#responsiveRez').val('1');")
+                 Run("__plumui.rezChange();")
+                 Assert.Equal(1, dataAccess.ResponsiveRez)
+                 Assert.Equal(False, Eval("$('#deleteRez').is(':visible')"))
+
+                 Run("$('#responsiveRez').val('" & r.id & "');")
+                 Run("__plumui.promptDeleteRez();")
+                 Run("__plumui.deleteRez(true);")
+                 Assert.Equal(14, dataAccess.ResponsiveRez)
+                 Assert.DoesNotContain("500 x 600", CStr(Eval("$('#responsiveRez').html()")))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CustomUserAgentsNeedBothFieldsAndCanBeDeleted()
+        OnUI(Sub()
+                 StartApp()
+                 ShowPage("ep://responsivesettings.html")
+                 Run("__plumui.showAddUA();")
+                 Run("$('#UADesc').val('Mine');")
+                 Run("__plumui.addUA(true);")
+                 Assert.Equal(True, Eval("$('#requiredFieldMissingUA').is(':visible')"))
+                 Run("$('#UADesc').val('Mine'); $('#UAStr').val('Agent/1.0');")
+                 Run("__plumui.addUA(true);")
+                 Assert.Contains("Agent/1.0", CStr(Eval("$('#CustomUserAgents').html()")))
+                 Dim ua As userAgent = dataAccess.getUserAgents(True, "").Single()
+                 Run("__plumui.deleteUAPrompt(" & ua.id & ");")
+                 Run("__plumui.deleteUA(true);")
+                 Assert.Empty(dataAccess.getUserAgents(True, ""))
+                 Assert.DoesNotContain("Agent/1.0", CStr(Eval("$('#CustomUserAgents').html()")))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FavoritesNeedBothFieldsAndAreListedEditedAndDeleted()
+        OnUI(Sub()
+                 StartApp()
+                 ShowPage("ep://favs.html")
+                 Dim before As Integer = dataAccess.getFavorites().Count
+                 Run("__plumui.showAddFav();")
+                 Run("$('#favName').val('Home');")
+                 Run("__plumui.addFav(true);")
+                 Assert.Equal(True, Eval("$('#requiredFieldMissingFav').is(':visible')"))
+                 Run("$('#favName').val('Home'); $('#favURL').val('ep://test.html');")
+                 Run("__plumui.addFav(true);")
+                 Assert.Equal(before + 1, dataAccess.getFavorites().Count)
+                 Assert.Contains("(ctrl-" & (before + 1) & ")", CStr(Eval("$('#favsList').html()")))
+
+                 Dim id As Integer = dataAccess.getFavorites().Last().id
+                 Run("__plumui.showEditFav(" & id & ");")
+                 Assert.Equal("Home", Eval("$('#editFavName').val()"))
+                 Run("$('#editFavName').val('Start');")
+                 Run("__plumui.editFavComplete(true);")
+                 Assert.Equal("Start", dataAccess.loadFav(id).favName)
+                 Assert.Contains("Start", CStr(Eval("$('#favsList').html()")))
+
+                 Run("__plumui.deleteFavPrompt(" & id & ");")
+                 Run("__plumui.deleteFav(true);")
+                 Assert.Null(dataAccess.loadFav(id))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GlobalSettingsAreSavedAndTheCacheIsFlaggedForClearing()
+        OnUI(Sub()
+                 StartApp()
+                 ShowPage("ep://settings.html")
+                 Run("$('#chkDisableHotKeys').prop('checked', true); $('#defaultPage').val('ep://test.html?home');")
+                 Run("__plumui.globalSettingsChanged();")
+                 Assert.True(dataAccess.DisableHotKeys)
+                 Assert.Equal("ep://test.html?home", dataAccess.defaultPage)
+                 Run("$('#chkDisableHotKeys').prop('checked', false); $('#defaultPage').val('ep://test.html');")
+                 Run("__plumui.globalSettingsChanged();")
+                 Assert.False(dataAccess.DisableHotKeys)
+
+                 Run("__plumui.clearCache();")
+                 Assert.Equal(True, Eval("$('#dialogClearCache').is(':visible')"))
+                 Run("__plumui.clearCacheAnswer(true);")
+                 Assert.True(dataAccess.needToClearCache())
+                 Assert.Equal(True, Eval("$('#yesClear').is(':visible')"))
+                 Run("__plumui.clearCacheAnswer(false);")
+                 Assert.False(dataAccess.needToClearCache())
+                 Assert.Equal(True, Eval("$('#noClear').is(':visible')"))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AChangeInAnAutoRefreshFolderReloadsOpenSimulators()
+        OnUI(Sub()
+                 StartApp()
+                 Dim sim As Form = Launch(6)
+                 ShowPage("ep://settings.html")
+                 ' The folder dialog opens at the program's folder; OK takes it.
+                 WhenDialog(Sub(f) Press(f, "OK"))
+                 Run("__plumui.promptForDir();")
+                 Dim dir As refreshDir = dataAccess.getRefreshDirs().Single()
+                 Assert.Contains(Path.GetFileName(dir.dir.TrimEnd("/"c)), CStr(Eval("$('#autoList').html()")))
+
+                 Dim page As String = Path.Combine(dir.dir, "watched", "page.html")
+                 Directory.CreateDirectory(Path.GetDirectoryName(page))
+                 File.WriteAllText(page, "<html><head><title>before</title></head><body></body></html>")
+                 DirectCast(sim, ISimulator).navigate("file://" & page)
+                 Assert.True(WaitFor(Function() ViewOf(sim).Title = "before"))
+                 File.WriteAllText(page, "<html><head><title>after</title></head><body></body></html>")
+                 Assert.True(WaitFor(Function() ViewOf(sim).Title = "after"))
+
+                 Run("__plumui.deleteRefreshDirPrompt(" & dir.id & ");")
+                 Run("__plumui.deleteRefreshDir(true);")
+                 Assert.Empty(dataAccess.getRefreshDirs())
+                 Directory.Delete(Path.GetDirectoryName(page), True)
+                 CloseSimulators()
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ConsoleShowsSimulatorLogsEncodedWithoutPrivateLinesAndClears()
+        OnUI(Sub()
+                 StartApp()
+                 Dim sim As Form = Launch(6)
+                 ViewOf(sim).ExecuteScript("console.log('<b>hello</b>'); console.log('<EP_PRIVATE> secret');")
+                 ShowPage("ep://console.html")
+                 Dim c As String = MainUI.getConsoleContents()
+                 Assert.Contains("hello", c)
+                 Assert.DoesNotContain("<b>hello", c)
+                 Assert.DoesNotContain("secret", c)
+                 Run("__plumui.clearConsole();")
+                 Assert.DoesNotContain("hello", MainUI.getConsoleContents())
+                 CloseSimulators()
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GroupControlShowsThumbnailsAndHidesShowsAndClosesSimulators()
+        OnUI(Sub()
+                 Dim main As frmMain = StartApp()
+                 CloseSimulators()
+                 Launch(6)
+                 Launch(4)
+                 ShowPage("ep://group-control.html")
+                 Assert.Equal("2 Active Simulator Instances", Eval("$('#activeMsg').text()"))
+                 Assert.True(main.PictureBox2.Visible AndAlso main.PictureBox2.Image IsNot Nothing)
+                 Assert.False(main.PictureBox3.Visible)
+
+                 main.ContextMenuStrip1.Show(main.PictureBox1, New Point(1, 1))
+                 main.HideToolStripMenuItem.PerformClick()
+                 Pump()
+                 Assert.Equal(0.0, Application.OpenForms(1).Opacity)
+                 Assert.Equal(Color.Red, main.PictureBox1.BackColor)
+                 main.ContextMenuStrip1.Show(main.PictureBox1, New Point(1, 1))
+                 main.ShowToolStripMenuItem.PerformClick()
+                 Pump()
+                 Assert.Equal(1.0, Application.OpenForms(1).Opacity)
+                 main.ContextMenuStrip1.Show(main.PictureBox2, New Point(1, 1))
+                 main.CloseToolStripMenuItem.PerformClick()
+                 Pump()
+                 Assert.Single(Simulators())
+
+                 Run("__plumui.closeAll();")
+                 Assert.Equal(True, Eval("$('#dialogCloseAll').is(':visible')"))
+                 Run("__plumui.closeAllSims(true);")
+                 Assert.Empty(Simulators())
+                 ShowPage("ep://main.html")
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GpsLocationIsStoredResetAndAnsweredToASimulator()
+        OnUI(Sub()
+                 StartApp()
+                 Run("__plumui.setLocation(10.5, -20.25);")
+                 Assert.Equal(10.5, CDbl(Eval("__plumui.getUserLat();")))
+                 Assert.Equal(-20.25, CDbl(Eval("__plumui.getUserLon();")))
+                 Dim page As New ScriptSink
+                 Call New GeoBind(page).geo()
+                 Assert.Contains("__p.coords.latitude = 10.5;__p.coords.longitude = -20.25;__pg.cb(__p);", page.script)
+                 Run("__plumui.resetLatLon();")
+                 Assert.Equal(32.802152850685715, CDbl(Eval("__plumui.getUserLat();")), 9)
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LicensePageShowsTheTrialOpensPurchaseAndDeactivationIsRefused()
+        OnUI(Sub()
+                 StartApp()
+                 daysLeft = 7
+                 ShowPage("ep://about.html")
+                 Assert.Contains("7 days", CStr(Eval("$('#trial').html()")))
+                 Assert.Equal(False, Eval("$('#licInfo').is(':visible')"))
+                 Assert.Contains("v1.1.3", CStr(Eval("$('#aboutVer').html()")))
+
+                 Dim title As String = Nothing
+                 WhenDialog(Sub(f)
+                                title = DirectCast(f, frmTrialExpiredUI).Label1.Text
+                                f.Close()
+                            End Sub)
+                 Run("__plumui.purchaseNow();")
+                 Assert.True(WaitFor(Function() title IsNot Nothing))
+                 Assert.Equal("BelreRio 2012 - Activation", title)
+
+                 Dim serial As String = "ES" & New String("Y"c, 25)
+                 dataAccess.aWebKitVersion = serial
+                 Dim failed As Boolean = False
+                 WhenDialog(Sub(f)
+                                WhenDialog(Sub(m)
+                                               failed = True
+                                               m.Close()
+                                           End Sub)
+                                Press(f, "Yes")
+                            End Sub)
+                 Run("__plumui.deactivateLic();")
+                 Assert.True(WaitFor(Function() failed))
+                 Assert.Equal(serial, dataAccess.aWebKitVersion)
+                 dataAccess.aWebKitVersion = ""
+                 My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\com.aldebex.ems2012", "SerialNumber", "")
+             End Sub)
+    End Sub
+End Class
+
+''' <summary>Takes the script a simulator is told to run.</summary>
+Public Class ScriptSink
+    Implements IGenericHandler
+    Public script As String = ""
+
+    Public Sub executeScript(ByVal s As String) Implements IGenericHandler.executeScript
+        script &= s
+    End Sub
+
+    Public Function userAgent() As String Implements IGenericHandler.userAgent
+        Return ""
+    End Function
+
+    Public Function deviceID() As Integer Implements IGenericHandler.deviceID
+        Return 6
+    End Function
+End Class
