@@ -176,6 +176,16 @@ Public Module Harness
         Next
         f.Close()
     End Sub
+
+    ''' <summary>
+    ''' Opens a control's menu as a right click does: Mono's ContextMenuStrip takes the control it
+    ''' opens over through an internal call, which Show alone does not make.
+    ''' </summary>
+    Public Sub OpenMenu(ByVal menu As ContextMenuStrip, ByVal over As Control)
+        Dim setSource As Reflection.MethodInfo = GetType(ContextMenuStrip).GetMethod("SetSourceControl", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        If setSource IsNot Nothing Then setSource.Invoke(menu, New Object() {over})
+        menu.Show(over, New Point(1, 1))
+    End Sub
 End Module
 
 ''' <summary>A request for SchemeHandler, as the browser hands it one.</summary>

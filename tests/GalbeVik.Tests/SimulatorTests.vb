@@ -44,6 +44,7 @@ Public Class SimulatorTests
                          ElseIf c.Request.Url.AbsolutePath = "/secret" Then
                              logins.Add(Text.Encoding.ASCII.GetString(Convert.FromBase64String(c.Request.Headers("Authorization").Substring(6))))
                          End If
+                         c.Response.ContentType = "text/html"
                          Dim b As Byte() = Text.Encoding.UTF8.GetBytes(page)
                          c.Response.OutputStream.Write(b, 0, b.Length)
                          c.Response.Close()
@@ -60,12 +61,16 @@ Public Class SimulatorTests
 
                      sim.TextBox1.Text = base & "/one"
                      stdAddressBarKeyUp(sim.uniqueID, sim, sim.TextBox1, New KeyEventArgs(Keys.Enter))
-                     Assert.True(WaitFor(Function() wv.Title = "/one"))
+                     Assert.True(WaitFor(Function() wv.Title = "/one"), wv.Address & " " & wv.Title)
                      Assert.Equal("http://" & base & "/one", wv.Address)
                      Assert.Equal(dataAccess.loadDevice(6).UserAgentString, agents.Last())
 
+                     ' The menu's user agent goes with the next request.
+                     Dim ua As userAgent = sim.ToolStripComboBoxUA.Items.Cast(Of userAgent).Single(Function(u) u.id = 2)
+                     sim.ToolStripComboBoxUA.SelectedItem = ua
                      sim.navigate("http://" & base & "/two")
                      Assert.True(WaitFor(Function() wv.Title = "/two"))
+                     Assert.Equal(ua.ua, agents.Last())
                      sim.Button3.PerformClick()
                      Assert.True(WaitFor(Function() wv.Title = "/one"))
                      sim.Button4.PerformClick()
@@ -130,6 +135,7 @@ Public Class SimulatorTests
                  Assert.False(keys.OnKeyEvent(wv, KeyType.RawKeyDown, 38, 2, False, False))
                  Assert.Equal(1.0, sim.zoom, 5)
                  dataAccess.DisableHotKeys = False
+                 dataAccess.deleteFav(dataAccess.getFavorites().Last().id)
                  File.Delete(page)
                  CloseSimulators()
              End Sub)
@@ -156,15 +162,15 @@ Public Class SimulatorTests
                  Assert.Equal(New Size(pad.ChromeWidth(pad.InitialOrientation), pad.ChromeHeight(pad.InitialOrientation)), i.ClientSize)
                  Assert.Equal(dataAccess.defaultPage, i.wv.Address)
 
-                 i.toggleChrome()
-                 Assert.True(WaitFor(Function() i.ClientSize = i.wv.Size))
-
                  Dim before As Integer = dataAccess.getFavorites().Count
                  i.Controls.OfType(Of Button).Single(Function(b) b.Text = "+").PerformClick()
                  Dim fav As favorite = dataAccess.getFavorites().Last()
                  Assert.Equal(before + 1, dataAccess.getFavorites().Count)
                  Assert.Equal(i.wv.Address, fav.URL)
                  dataAccess.deleteFav(fav.id)
+                 i.toggleChrome()
+                 Assert.True(WaitFor(Function() i.ClientSize = i.wv.Size))
+
                  CloseSimulators()
              End Sub)
     End Sub
@@ -183,11 +189,6 @@ Public Class SimulatorTests
                  Assert.Equal(New Size(small.width, small.height), wv.Size)
                  sim.ToolStripMenuItem1.PerformClick()
                  Assert.Equal(New Size(small.height, small.width), wv.Size)
-
-                 Dim ua As userAgent = sim.ToolStripComboBoxUA.Items.Cast(Of userAgent).Single(Function(u) u.id = 2)
-                 sim.ToolStripComboBoxUA.SelectedItem = ua
-                 Pump()
-                 Assert.Equal(ua.ua, sim.device.UserAgentString)
 
                  sim.ToolStripMenuItem13.PerformClick()
                  Assert.Equal(0.5, sim.Opacity, 2)
@@ -217,7 +218,7 @@ Public Class SimulatorTests
                  sim.ToolStripMenuItem6.PerformClick()
                  ViewOf(sim).KeyboardHandler.OnKeyEvent(ViewOf(sim), KeyType.KeyUp, 80, 2, False, False)
                  Assert.Equal({"shot_1.png", "shot_2.png"}, Directory.GetFiles(dir, "shot_*.png").Select(AddressOf Path.GetFileName).OrderBy(Function(n) n).ToArray())
-                 Using b As New Bitmap(Path.Combine(dir, "shot_1.png"))
+                 Using b As New Bitmap(Path.Combine(dir, "shot_1.png").Replace("\", "/"))
                      Assert.Equal(ViewOf(sim).Size, b.Size)
                  End Using
                  sim.saveThumbNail(7)
