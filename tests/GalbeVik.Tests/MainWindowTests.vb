@@ -190,6 +190,12 @@ Public Class MainWindowTests
                  File.WriteAllText(page, "<html><head><title>after</title></head><body></body></html>")
                  Assert.True(WaitFor(Function() ViewOf(sim).Title = "after"))
 
+                 ' The screenshot folder is picked the same way.
+                 WhenDialog(Sub(f) Press(f, "OK"))
+                 Run("__plumui.promptForDirSS();")
+                 Assert.Equal(dir.dir, dataAccess.screenShotDir)
+                 Assert.Contains(Path.GetFileName(dir.dir.TrimEnd("/"c)), CStr(Eval("$('#ssDir').html()")))
+
                  Run("__plumui.deleteRefreshDirPrompt(" & dir.id & ");")
                  Run("__plumui.deleteRefreshDir(true);")
                  Assert.Empty(dataAccess.getRefreshDirs())

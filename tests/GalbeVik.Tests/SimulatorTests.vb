@@ -59,11 +59,19 @@ Public Class SimulatorTests
                      Dim wv As WinForms.WebView = ViewOf(sim)
                      Dim base As String = "127.0.0.1:" & port
 
+                     Dim log As New IO.StringWriter
+                     Dim listener As New TextWriterTraceListener(log)
+                     Trace.Listeners.Add(listener)
                      sim.TextBox1.Text = base & "/one"
                      stdAddressBarKeyUp(sim.uniqueID, sim, sim.TextBox1, New KeyEventArgs(Keys.Enter))
                      Assert.True(WaitFor(Function() wv.Title = "/one"), wv.Address & " " & wv.Title)
                      Assert.Equal("http://" & base & "/one", wv.Address)
                      Assert.Equal(dataAccess.loadDevice(6).UserAgentString, agents.Last())
+                     ' The page is told the agent and given the geolocation polyfill and the touch emulation.
+                     Trace.Listeners.Remove(listener)
+                     Assert.Contains("navigator.userAgent = """ & agents.Last() & """", log.ToString())
+                     Assert.Contains("window.navigator.geolocation.getCurrentPosition = function(cb) {__pg.cb = cb;__plumgps.geo();}", log.ToString())
+                     Assert.Contains("is_touch_device", log.ToString())
 
                      ' The menu's user agent goes with the next request.
                      Dim ua As userAgent = sim.ToolStripComboBoxUA.Items.Cast(Of userAgent).Single(Function(u) u.id = 2)
@@ -151,6 +159,15 @@ Public Class SimulatorTests
                  Assert.Equal(New Size(d.ChromeWidth(1), d.ChromeHeight(1)), i.ClientSize)
                  Assert.Equal(New Rectangle(d.BrowserWindowX(1), d.BrowserWindowY(1), d.BrowserWindowWidth(1), d.BrowserWindowHeight(1)), i.wv.Bounds)
 
+                 ' The keyboard shows over the browser while the address box has the focus.
+                 Dim kb As Panel = i.Controls.OfType(Of Panel).Single()
+                 i.Activate()
+                 i.Controls.OfType(Of TextBox).Single().Focus()
+                 Assert.True(WaitFor(Function() kb.Visible))
+                 Assert.Equal(i.wv.Bottom, kb.Bottom)
+                 i.wv.Focus()
+                 Assert.True(WaitFor(Function() Not kb.Visible))
+
                  i.rotate()
                  Assert.True(WaitFor(Function() i.orientation = simOrientation.simLandscape))
                  Assert.Equal(New Size(d.ChromeWidth(2), d.ChromeHeight(2)), i.ClientSize)
@@ -190,6 +207,17 @@ Public Class SimulatorTests
                  sim.ToolStripMenuItem1.PerformClick()
                  Assert.Equal(New Size(small.height, small.width), wv.Size)
 
+                 ' Save the window's size as a custom resolution (offered at the resizable default).
+                 sim.ToolStripComboBox1.SelectedItem = sim.ToolStripComboBox1.Items.Cast(Of resolution).Single(Function(r) r.id = 14)
+                 Pump()
+                 Dim custom As Integer = dataAccess.getResolutions().Count
+                 WhenDialog(Sub(f) Press(f, "Yes"))
+                 sim.toolSaveRez.PerformClick()
+                 Assert.Equal(custom + 1, dataAccess.getResolutions().Count)
+                 Dim saved As resolution = dataAccess.getResolutions().Last()
+                 Assert.Equal(New Size(saved.width, saved.height), wv.Size)
+                 dataAccess.deleteRez(saved.id)
+
                  sim.ToolStripMenuItem13.PerformClick()
                  Assert.Equal(0.5, sim.Opacity, 2)
                  Assert.True(sim.ToolStripMenuItem13.Checked AndAlso Not sim.ToolStripMenuItem18.Checked)
@@ -209,7 +237,7 @@ Public Class SimulatorTests
         OnUI(Sub()
                  StartApp()
                  CloseSimulators()
-                 dataAccess.SSEffect = False
+                 dataAccess.SSEffect = True
                  Dim sim As frmResponsive = DirectCast(Launch(6), frmResponsive)
                  Dim dir As String = dataAccess.screenShotDir
                  For Each f As String In Directory.GetFiles(dir, "shot_*.png")
