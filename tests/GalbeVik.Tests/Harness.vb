@@ -186,6 +186,16 @@ Public Module Harness
         If setSource IsNot Nothing Then setSource.Invoke(menu, New Object() {over})
         menu.Show(over, New Point(1, 1))
     End Sub
+
+    ''' <summary>Every control inside c, at any depth.</summary>
+    Public Function Descendants(ByVal c As Control) As List(Of Control)
+        Dim all As New List(Of Control)
+        For Each child As Control In c.Controls
+            all.Add(child)
+            all.AddRange(Descendants(child))
+        Next
+        Return all
+    End Function
 End Module
 
 ''' <summary>A request for SchemeHandler, as the browser hands it one.</summary>

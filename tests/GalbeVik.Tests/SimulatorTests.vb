@@ -249,6 +249,15 @@ Public Class SimulatorTests
                  Using b As New Bitmap(Path.Combine(dir, "shot_1.png").Replace("\", "/"))
                      Assert.Equal(ViewOf(sim).Size, b.Size)
                  End Using
+                 ' A named shot: the file dialog's name box (the empty one of its two), then Save.
+                 Dim named As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".png")
+                 WhenDialog(Sub(f)
+                                Descendants(f).OfType(Of ComboBox).Single(Function(c) c.Text = "").Text = named
+                                Descendants(f).OfType(Of Button).Single(Function(b) b.Text = "Save").PerformClick()
+                            End Sub)
+                 sim.ToolStripMenuItem5.PerformClick()
+                 Assert.True(File.Exists(named))
+                 File.Delete(named)
                  sim.saveThumbNail(7)
                  Assert.True(File.Exists(Path.Combine(dataAccess.getCachePath(), "thumb7.png")))
                  CloseSimulators()
