@@ -84,6 +84,14 @@ Public Class MainWindowTests
                  Assert.Equal(True, Eval("$('#deleteRez').is(':visible')"))
                  Assert.Equal("Launch 500 x 600", Eval("$('#launchResponsive').text()"))
 
+                 ' Launch all opens a window at each custom resolution.
+                 CloseSimulators()
+                 Pump(1100)
+                 Run("__plumui.launchAll();")
+                 Assert.True(WaitFor(Function() Simulators().Count = 1 AndAlso Simulators()(0).loaded()))
+                 Assert.Equal(New Size(500, 600), ViewOf(Simulators()(0).frm).Size)
+                 CloseSimulators()
+
                  Run("$('#responsiveRez').val('1');")
                  Run("__plumui.rezChange();")
                  Assert.Equal(1, dataAccess.ResponsiveRez)
