@@ -378,64 +378,11 @@ Public Class frmResponsive
     End Sub
 
     Private Sub saveScreenShot(ByVal fileName As String, Optional ByVal saveAsThumbNail As Boolean = False)
-        ' GDI+ writes the file itself, outside Mono's path mapping, so the path uses this system's separator.
-        fileName = fileName.Replace("\", IO.Path.DirectorySeparatorChar)
-        Dim offsetX As Integer = 0
-        Dim offsetY As Integer = 0
-        Dim frozenCaption As String = ""
-        Dim setCaption As Boolean = False
-        Dim captionHeight As Integer = 0
-        Dim frozenHeight As Integer = 0
-
-        ' Pending window messages are processed first, so the capture reflects the latest paint.
-        ' If the capture returns Nothing, no file is written.
-        My.Application.DoEvents()
-        Dim r As Bitmap = plumUtils.getCapture(_core.wv, False)
-        If r Is Nothing Then Exit Sub
-
-        If saveAsThumbNail Then
-
-            Dim s As Double = 0
-            ' Thumbnail scale is 0.15 for large browsers and 0.2 otherwise. For example, a
-            ' 1024x768 capture becomes 154x115, and 320x480 becomes 64x96.
-            If _core.wv.Height >= 768 Or _core.wv.Width > 768 Then
-                s = 0.15
-            Else
-                s = 0.2
-            End If
-
-            Dim r2 As Bitmap = New Bitmap(CInt(r.Width * s), CInt(r.Height * s))
-            Using g As Graphics = Graphics.FromImage(r2)
-                g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
-                g.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
-                g.PixelOffsetMode = System.Drawing.Drawing2D.PixelOffsetMode.HighQuality
-                g.DrawImage(r, New Rectangle(0, 0, CInt(r.Width * s), CInt(r.Height * s)))
-            End Using
-            r2.Save(fileName)
-        Else
-            r.Save(fileName)
-        End If
+        plumUtils.saveScreenShot(_core.wv, fileName, saveAsThumbNail)
     End Sub
 
     Public Sub saveQuickScreenShot() Implements ISimulator.saveQuickScreenShot
-        Dim idx As Integer = 0
-        Dim dir As String = ""
-
-        dir = PlumGlobals.dataAccess.screenShotDir
-
-        ' Picks the lowest unused number starting at 1. With shot_1 and shot_3 present, the new
-        ' file is shot_2.png.
-        Do
-            idx += 1
-        Loop Until My.Computer.FileSystem.FileExists(dir & "\" & "shot_" & idx & ".png") = False
-
-        saveScreenShot(dir & "\" & "shot_" & idx & ".png")
-
-        If PlumGlobals.dataAccess.SSEffect Then
-            ' WaitToComplete blocks this thread until the sound has finished.
-            My.Computer.Audio.Play(Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("GalbeVik.camera1.wav"), AudioPlayMode.WaitToComplete)
-        End If
-
+        plumUtils.saveQuickScreenShot(_core.wv)
     End Sub
 
     Private Sub ContextMenuStrip1_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening

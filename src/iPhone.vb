@@ -398,43 +398,11 @@ Public Class iPhone
 #Region "Screenshots"
 
     Private Sub saveScreenShot(ByVal fileName As String, Optional ByVal saveAsThumbNail As Boolean = False)
-        ' GDI+ writes the file itself, outside Mono's path mapping, so the path uses this system's separator.
-        fileName = fileName.Replace("\", IO.Path.DirectorySeparatorChar)
-        ' Pending window messages are processed first, so the capture reflects the latest paint.
-        My.Application.DoEvents()
-        Dim r As Bitmap = plumUtils.getCapture(wv, False)
-        If r Is Nothing Then Exit Sub
-
-        If saveAsThumbNail Then
-            ' Thumbnail scale is 0.15 for large browsers and 0.2 otherwise.
-            Dim s As Double = IIf(wv.Height >= 768 Or wv.Width > 768, 0.15, 0.2)
-            Dim r2 As Bitmap = New Bitmap(CInt(r.Width * s), CInt(r.Height * s))
-            Using g As Graphics = Graphics.FromImage(r2)
-                g.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
-                g.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
-                g.PixelOffsetMode = System.Drawing.Drawing2D.PixelOffsetMode.HighQuality
-                g.DrawImage(r, New Rectangle(0, 0, CInt(r.Width * s), CInt(r.Height * s)))
-            End Using
-            r2.Save(fileName)
-        Else
-            r.Save(fileName)
-        End If
+        plumUtils.saveScreenShot(wv, fileName, saveAsThumbNail)
     End Sub
 
     Public Sub saveQuickScreenShot() Implements ISimulator.saveQuickScreenShot
-        Dim idx As Integer = 0
-        Dim dir As String = PlumGlobals.dataAccess.screenShotDir
-
-        ' Picks the lowest unused number starting at 1.
-        Do
-            idx += 1
-        Loop Until My.Computer.FileSystem.FileExists(dir & "\" & "shot_" & idx & ".png") = False
-
-        saveScreenShot(dir & "\" & "shot_" & idx & ".png")
-
-        If PlumGlobals.dataAccess.SSEffect Then
-            My.Computer.Audio.Play(Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream("GalbeVik.camera1.wav"), AudioPlayMode.WaitToComplete)
-        End If
+        plumUtils.saveQuickScreenShot(wv)
     End Sub
 
     Public Sub saveThumbNail(ByVal c As Integer) Implements ISimulator.saveThumbNail
