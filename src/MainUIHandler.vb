@@ -16,7 +16,7 @@ Public Class MainUIHandler
     Private Const PAGE_HELP As String = "help"
     Private Const PAGE_ABOUT As String = "about"
 
-    Private _lastLoadDeviceCall As Integer = 0
+    Private _lastLoadDeviceCall As New Dictionary(Of String, Integer)
 
     Private _showedCacheWasClearedMsg As Boolean = False
     Private _showedSSDirResetMsg As Boolean = False
@@ -78,10 +78,12 @@ Public Class MainUIHandler
         ' CefSharp invokes whatever function this method is bound to many times in different threads for an unknown reason
         ' this is a hack to try to prevent this
 
-        If System.Environment.TickCount - _lastLoadDeviceCall <= 1000 Then
+        ' A call for another device or resolution (as launchAll makes) is no repeat.
+        Dim key As String = id & "," & forceRez
+        If _lastLoadDeviceCall.ContainsKey(key) AndAlso System.Environment.TickCount - _lastLoadDeviceCall(key) <= 1000 Then
             Exit Sub
         Else
-            _lastLoadDeviceCall = System.Environment.TickCount
+            _lastLoadDeviceCall(key) = System.Environment.TickCount
         End If
 
         dataAccess = Nothing
@@ -182,7 +184,7 @@ Public Class MainUIHandler
     '  Any calls to console.log() will appear in this output console
     Public Sub addConsoleMsg(ByVal s As String)
 
-        _consoleContents.Add(System.Net.WebUtility.HtmlEncode(s))
+        _consoleContents.Add(s)
         If _consoleVisible Then
             updateConsoleContents()
         End If

@@ -1,12 +1,14 @@
 ' Stand-in for CefSharp (a renderer that runs only on Windows), written from the program's callers.
 ' The little of JavaScript's syntax that the stand-in reads: splitting a script into statements,
 ' literal arguments ('...' and "..." strings with backslash escapes, numbers, true, false, null,
-' undefined), and turning those values into strings, truth values and .NET parameter types.
+' undefined), turning those values into strings, truth values and .NET parameter types, taking
+' function declarations out of a script, and putting arguments in place of a body's parameters.
 Namespace CefSharp
 
     Friend NotInheritable Class Js
         Private Shared ReadOnly NumberPattern As New Regex("\G-?(?:\d+\.?\d*|\.\d+)(?:[eE][+-]?\d+)?")
         Private Shared ReadOnly WordPattern As New Regex("\G[A-Za-z_$][\w$]*")
+        Private Shared ReadOnly FunctionPattern As New Regex("\bfunction\s+([A-Za-z_$][\w$]*)\s*\(([^)]*)\)\s*\{")
 
         Private Sub New()
         End Sub
@@ -47,6 +49,93 @@ Namespace CefSharp
                 End If
             Next
             Return result
+        End Function
+
+        ''' <summary>
+        ''' Takes each function name(parameters) { body } out of script into functions, as its
+        ''' parameter names and body, and answers the rest, with the lines the declarations took
+        ''' left blank so that each statement keeps its line.
+        ''' </summary>
+        Public Shared Function TakeFunctions(script As String, functions As Dictionary(Of String, Tuple(Of String(), String))) As String
+            Dim m As Match = FunctionPattern.Match(script)
+            Do While m.Success
+                Dim open As Integer = m.Index + m.Length - 1
+                Dim close As Integer = ClosingBrace(script, open)
+                Dim parameters As String() = m.Groups(2).Value.Split(","c).Select(Function(p) p.Trim()).Where(Function(p) p <> "").ToArray()
+                functions(m.Groups(1).Value) = Tuple.Create(parameters, script.Substring(open + 1, close - open - 1))
+                Dim lines As Integer = script.Substring(m.Index, close - m.Index).Count(Function(c) c = ChrW(10))
+                script = script.Substring(0, m.Index) & New String(ChrW(10), lines) & script.Substring(Math.Min(close + 1, script.Length))
+                m = FunctionPattern.Match(script, m.Index)
+            Loop
+            Return script
+        End Function
+
+        ''' <summary>The } that closes the { at open, outside strings; the end when none does.</summary>
+        Private Shared Function ClosingBrace(s As String, open As Integer) As Integer
+            Dim depth As Integer = 0
+            Dim quote As Char = ChrW(0)
+            For i As Integer = open To s.Length - 1
+                If quote <> ChrW(0) Then
+                    If s(i) = "\"c Then
+                        i += 1
+                    ElseIf s(i) = quote Then
+                        quote = ChrW(0)
+                    End If
+                Else
+                    Select Case s(i)
+                        Case "'"c, """"c, "`"c
+                            quote = s(i)
+                        Case "{"c
+                            depth += 1
+                        Case "}"c
+                            depth -= 1
+                            If depth = 0 Then Return i
+                    End Select
+                End If
+            Next
+            Return s.Length
+        End Function
+
+        ''' <summary>
+        ''' The body with each parameter (outside strings, and not after a dot) replaced by the
+        ''' literal of its argument; one with no argument becomes null.
+        ''' </summary>
+        Public Shared Function Substitute(body As String, parameters As String(), args As List(Of Object)) As String
+            Dim sb As New StringBuilder
+            Dim quote As Char = ChrW(0)
+            Dim i As Integer = 0
+            Do While i < body.Length
+                Dim c As Char = body(i)
+                Dim m As Match = WordPattern.Match(body, i)
+                If quote = ChrW(0) AndAlso m.Success Then
+                    Dim k As Integer = Array.IndexOf(parameters, m.Value)
+                    If k >= 0 AndAlso (i = 0 OrElse body(i - 1) <> "."c) Then
+                        sb.Append(ToJsLiteral(If(k < args.Count, args(k), Nothing)))
+                    Else
+                        sb.Append(m.Value)
+                    End If
+                    i += m.Length
+                    Continue Do
+                End If
+                If quote <> ChrW(0) AndAlso c = "\"c AndAlso i + 1 < body.Length Then
+                    sb.Append(c)
+                    i += 1
+                    c = body(i)
+                ElseIf quote <> ChrW(0) AndAlso c = quote Then
+                    quote = ChrW(0)
+                ElseIf quote = ChrW(0) AndAlso (c = "'"c OrElse c = """"c OrElse c = "`"c) Then
+                    quote = c
+                End If
+                sb.Append(c)
+                i += 1
+            Loop
+            Return sb.ToString()
+        End Function
+
+        ''' <summary>A value as a literal that ParseArgs reads back to it.</summary>
+        Public Shared Function ToJsLiteral(value As Object) As String
+            If TypeOf value IsNot String Then Return ToJsString(value)
+            Return """" & CStr(value).Replace("\", "\\").Replace("""", "\""").Replace(ChrW(10), "\n").Replace(ChrW(13), "\r") & """"
         End Function
 
         ''' <summary>

@@ -1,9 +1,10 @@
 ' Stand-in for CefSharp (a renderer that runs only on Windows), written from the program's callers.
 ' WebView is a plain control. Load fetches a page (a registered scheme such as ep through its
 ' factory, file:/// from disk, http and https through HttpWebRequest), keeps the history, reads the
-' HTML into a Page and runs the body's onload. It lays out no HTML or CSS and runs no general
-' JavaScript: ExecuteScript and EvaluateScript run only the statements the program and its pages
-' use (see RunStatement); any other statement is written to the trace log and skipped. It paints
+' HTML into a Page, runs the statements of its inline scripts (keeping their function
+' declarations) and then the body's onload. It lays out no HTML or CSS and runs no general
+' JavaScript: scripts run only the statements the program and its pages use (see RunStatement);
+' any other statement is written to the trace log and skipped. It paints
 ' the address, the title and the page's visible text. ShowDevTools shows nothing: there are no
 ' developer tools.
 Namespace CefSharp.WinForms
@@ -15,6 +16,8 @@ Namespace CefSharp.WinForms
         Private Const LoadFailed As Integer = -2
         Private Shared ReadOnly JQueryCall As New Regex("^\$\(\s*(['""])#([^'""]+)\1\s*\)\s*\.\s*([A-Za-z_]\w*)\s*\((.*)\)$", RegexOptions.Singleline)
         Private Shared ReadOnly ObjectCall As New Regex("^([A-Za-z_$][\w$]*)\s*\.\s*([A-Za-z_$][\w$]*)\s*\((.*)\)$", RegexOptions.Singleline)
+        Private Shared ReadOnly FunctionCall As New Regex("^([A-Za-z_$][\w$]*)\s*\((.*)\)$", RegexOptions.Singleline)
+        Private Shared ReadOnly InlineScript As New Regex("<script\b(?![^>]*\bsrc\s*=)[^>]*>(.*?)</script", RegexOptions.Singleline Or RegexOptions.IgnoreCase)
         Private Shared ReadOnly NewOption As New Regex("^\s*new\s+Option\s*\((.*)\)\s*$", RegexOptions.Singleline)
 
         Private ReadOnly _startAddress As String
@@ -26,6 +29,7 @@ Namespace CefSharp.WinForms
         Private ReadOnly _history As New List(Of String)
         Private _historyIndex As Integer = -1
         Private ReadOnly _objects As New Dictionary(Of String, Object)
+        Private ReadOnly _functions As New Dictionary(Of String, Tuple(Of String(), String))
 
         Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
         Public Event ConsoleMessage As EventHandler(Of ConsoleMessageEventArgs)
@@ -125,8 +129,8 @@ Namespace CefSharp.WinForms
         ''' <summary>
         ''' Loads url at once, on the calling thread. historyIndex is the history entry it is
         ''' (-1 for a new one). PropertyChanged comes as IsLoading (True), Address, Title,
-        ''' IsLoading (False); Address already holds url when the first is raised, and the body's
-        ''' onload runs before the last.
+        ''' IsLoading (False); Address already holds url when the first is raised, and the inline
+        ''' scripts, then the body's onload, run before the last.
         ''' </summary>
         Private Sub Navigate(url As String, type As NavigationType, historyIndex As Integer)
             Dim request As New Request(url)
@@ -161,6 +165,13 @@ Namespace CefSharp.WinForms
             _page = New Page(html)
             _title = _page.Title
             Notify("Title")
+            _functions.Clear()
+            For Each script As Match In InlineScript.Matches(html)
+                Dim lineBefore As Integer = html.Take(script.Groups(1).Index).Count(Function(c) c = ChrW(10))
+                For Each statement As Tuple(Of String, Integer) In Js.SplitStatements(Js.TakeFunctions(script.Groups(1).Value, _functions))
+                    RunStatement(statement.Item1, lineBefore + statement.Item2)
+                Next
+            Next
             Dim onload As String = _page.OnLoad
             If Not String.IsNullOrEmpty(onload) Then ExecuteScript(onload)
             _isLoading = False
@@ -267,8 +278,10 @@ Namespace CefSharp.WinForms
 
         ''' <summary>
         ''' The statements understood: $('#id').method(...) on the page (see RunJQuery);
-        ''' console.log(...), raised as ConsoleMessage; and name.method(literals) on an object given
-        ''' to RegisterJsObject, its public method found by name without regard to case.
+        ''' console.log(...), raised as ConsoleMessage; name.method(literals) on an object given
+        ''' to RegisterJsObject, its public method found by name without regard to case; and
+        ''' name(literals) of a function the page's inline scripts declare, whose body's statements
+        ''' run with the literals in place of its parameters.
         ''' </summary>
         Private Function RunStatement(statement As String, line As Integer) As Object
             Dim m As Match = JQueryCall.Match(statement)
@@ -282,6 +295,14 @@ Namespace CefSharp.WinForms
                     Return Nothing
                 End If
                 If _objects.TryGetValue(m.Groups(1).Value, target) Then Return CallObject(target, m.Groups(2).Value, args, statement)
+            End If
+            m = FunctionCall.Match(statement)
+            Dim declared As Tuple(Of String(), String) = Nothing
+            If m.Success AndAlso _functions.TryGetValue(m.Groups(1).Value, declared) AndAlso Js.ParseArgs(m.Groups(2).Value, args) Then
+                For Each inner As Tuple(Of String, Integer) In Js.SplitStatements(Js.Substitute(declared.Item2, declared.Item1, args))
+                    RunStatement(inner.Item1, line)
+                Next
+                Return Nothing
             End If
             Skipped(statement)
             Return Nothing

@@ -85,12 +85,19 @@ Public Class MainWindowTests
                  Assert.Equal("Launch 500 x 600", Eval("$('#launchResponsive').text()"))
 
                  ' Launch all opens a window at each custom resolution.
+                 Run("__plumui.showAddRez();")
+                 Run("$('#rezWidth').val('333'); $('#rezHeight').val('444'); $('#rezNotes').val('second');")
+                 Run("__plumui.addRezComplete(true);")
+                 Dim second As Integer = dataAccess.ResponsiveRez
                  CloseSimulators()
                  Pump(1100)
                  Run("__plumui.launchAll();")
-                 Assert.True(WaitFor(Function() Simulators().Count = 1 AndAlso Simulators()(0).loaded()))
-                 Assert.Equal(New Size(500, 600), ViewOf(Simulators()(0).frm).Size)
+                 Assert.True(WaitFor(Function() Simulators().Count = 2 AndAlso Simulators().All(Function(s) s.loaded())))
+                 Assert.Equal({New Size(500, 600), New Size(333, 444)}, Simulators().Select(Function(s) ViewOf(s.frm).Size))
                  CloseSimulators()
+                 Run("$('#responsiveRez').val('" & second & "');")
+                 Run("__plumui.promptDeleteRez();")
+                 Run("__plumui.deleteRez(true);")
 
                  Run("$('#responsiveRez').val('1');")
                  Run("__plumui.rezChange();")
@@ -219,10 +226,19 @@ Public Class MainWindowTests
                  Dim sim As Form = Launch(6)
                  ViewOf(sim).ExecuteScript("console.log('<b>hello</b>'); console.log('<EP_PRIVATE> secret');")
                  ShowPage("ep://console.html")
-                 Dim c As String = MainUI.getConsoleContents()
-                 Assert.Contains("hello", c)
-                 Assert.DoesNotContain("<b>hello", c)
+                 ' The console page shows the gray span as markup and the message's own markup as text.
+                 Dim c As String = CStr(Eval("$('#consoleOutput').html()"))
+                 Assert.Contains("<span style=""color:gray"">ep://test.html(1): </span>&lt;b&gt;hello&lt;/b&gt;", c)
+                 Assert.DoesNotContain("&amp;lt;", c)
                  Assert.DoesNotContain("secret", c)
+
+                 ' A page's inline script logs too, with its line in the page.
+                 Dim page As String = Path.Combine(Path.GetTempPath(), "console-page.html")
+                 File.WriteAllText(page, "<html><body>" & vbLf & "<script>console.log(""from the page""); console.log('<EP_PRIVATE> hidden')</script></body></html>")
+                 DirectCast(sim, ISimulator).navigate("file://" & page)
+                 Assert.True(WaitFor(Function() CStr(Eval("$('#consoleOutput').html()")).Contains("console-page.html(2): </span>from the page")))
+                 Assert.DoesNotContain("hidden", CStr(Eval("$('#consoleOutput').html()")))
+                 File.Delete(page)
                  Run("__plumui.clearConsole();")
                  Assert.DoesNotContain("hello", MainUI.getConsoleContents())
                  CloseSimulators()
