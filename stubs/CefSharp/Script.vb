@@ -31,16 +31,8 @@ Namespace CefSharp
                         result.Add(Tuple.Create(text.Trim(), line))
                     End If
                     start = i + 1
-                ElseIf quote <> ChrW(0) Then
-                    If script(i) = "\"c Then
-                        i += 1
-                    ElseIf script(i) = quote Then
-                        quote = ChrW(0)
-                    End If
-                Else
+                ElseIf IsCode(script, i, quote) Then
                     Select Case script(i)
-                        Case "'"c, """"c, "`"c
-                            quote = script(i)
                         Case "("c, "{"c, "["c
                             depth += 1
                         Case ")"c, "}"c, "]"c
@@ -49,6 +41,27 @@ Namespace CefSharp
                 End If
             Next
             Return result
+        End Function
+
+        ''' <summary>
+        ''' Whether the character at i is code: outside strings, and no quote. quote carries the quote
+        ''' of the string the scan is in (ChrW(0) outside one) from one character to the next; a
+        ''' backslash in a string also steps i past the character it escapes.
+        ''' </summary>
+        Private Shared Function IsCode(s As String, ByRef i As Integer, ByRef quote As Char) As Boolean
+            If quote <> ChrW(0) Then
+                If s(i) = "\"c Then
+                    i += 1
+                ElseIf s(i) = quote Then
+                    quote = ChrW(0)
+                End If
+                Return False
+            End If
+            If s(i) = "'"c OrElse s(i) = """"c OrElse s(i) = "`"c Then
+                quote = s(i)
+                Return False
+            End If
+            Return True
         End Function
 
         ''' <summary>
@@ -75,16 +88,8 @@ Namespace CefSharp
             Dim depth As Integer = 0
             Dim quote As Char = ChrW(0)
             For i As Integer = open To s.Length - 1
-                If quote <> ChrW(0) Then
-                    If s(i) = "\"c Then
-                        i += 1
-                    ElseIf s(i) = quote Then
-                        quote = ChrW(0)
-                    End If
-                Else
+                If IsCode(s, i, quote) Then
                     Select Case s(i)
-                        Case "'"c, """"c, "`"c
-                            quote = s(i)
                         Case "{"c
                             depth += 1
                         Case "}"c
@@ -105,9 +110,9 @@ Namespace CefSharp
             Dim quote As Char = ChrW(0)
             Dim i As Integer = 0
             Do While i < body.Length
-                Dim c As Char = body(i)
-                Dim m As Match = WordPattern.Match(body, i)
-                If quote = ChrW(0) AndAlso m.Success Then
+                Dim start As Integer = i
+                Dim m As Match = If(IsCode(body, i, quote), WordPattern.Match(body, i), Match.Empty)
+                If m.Success Then
                     Dim k As Integer = Array.IndexOf(parameters, m.Value)
                     If k >= 0 AndAlso (i = 0 OrElse body(i - 1) <> "."c) Then
                         sb.Append(ToJsLiteral(If(k < args.Count, args(k), Nothing)))
@@ -117,16 +122,7 @@ Namespace CefSharp
                     i += m.Length
                     Continue Do
                 End If
-                If quote <> ChrW(0) AndAlso c = "\"c AndAlso i + 1 < body.Length Then
-                    sb.Append(c)
-                    i += 1
-                    c = body(i)
-                ElseIf quote <> ChrW(0) AndAlso c = quote Then
-                    quote = ChrW(0)
-                ElseIf quote = ChrW(0) AndAlso (c = "'"c OrElse c = """"c OrElse c = "`"c) Then
-                    quote = c
-                End If
-                sb.Append(c)
+                sb.Append(body, start, Math.Min(i + 1, body.Length) - start)
                 i += 1
             Loop
             Return sb.ToString()
