@@ -14,16 +14,16 @@ Namespace CefSharp
         End Sub
 
         ''' <summary>
-        ''' Splits at each ; that is outside strings, brackets and braces. Each statement comes
-        ''' trimmed, with the line it starts on (from 1).
+        ''' Splits at each ; (or separator) that is outside strings, brackets and braces. Each
+        ''' statement comes trimmed, with the line it starts on (from 1).
         ''' </summary>
-        Public Shared Function SplitStatements(script As String) As List(Of Tuple(Of String, Integer))
+        Public Shared Function SplitStatements(script As String, Optional separator As Char = ";"c) As List(Of Tuple(Of String, Integer))
             Dim result As New List(Of Tuple(Of String, Integer))
             Dim depth As Integer = 0
             Dim quote As Char = ChrW(0)
             Dim start As Integer = 0
             For i As Integer = 0 To script.Length
-                If i = script.Length OrElse (quote = ChrW(0) AndAlso depth <= 0 AndAlso script(i) = ";"c) Then
+                If i = script.Length OrElse (quote = ChrW(0) AndAlso depth <= 0 AndAlso script(i) = separator) Then
                     Dim text As String = script.Substring(start, i - start)
                     If text.Trim() <> "" Then
                         Dim first As Integer = start + text.Length - text.TrimStart().Length

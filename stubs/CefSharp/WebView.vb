@@ -280,8 +280,8 @@ Namespace CefSharp.WinForms
         ''' The statements understood: $('#id').method(...) on the page (see RunJQuery);
         ''' console.log(...), raised as ConsoleMessage; name.method(literals) on an object given
         ''' to RegisterJsObject, its public method found by name without regard to case; and
-        ''' name(literals) of a function the page's inline scripts declare, whose body's statements
-        ''' run with the literals in place of its parameters.
+        ''' name(arguments) of a function the page's inline scripts declare, whose body's statements
+        ''' run with the arguments' values (see ReadArgs) in place of its parameters.
         ''' </summary>
         Private Function RunStatement(statement As String, line As Integer) As Object
             Dim m As Match = JQueryCall.Match(statement)
@@ -298,7 +298,7 @@ Namespace CefSharp.WinForms
             End If
             m = FunctionCall.Match(statement)
             Dim declared As Tuple(Of String(), String) = Nothing
-            If m.Success AndAlso _functions.TryGetValue(m.Groups(1).Value, declared) AndAlso Js.ParseArgs(m.Groups(2).Value, args) Then
+            If m.Success AndAlso _functions.TryGetValue(m.Groups(1).Value, declared) AndAlso ReadArgs(m.Groups(2).Value, args) Then
                 For Each inner As Tuple(Of String, Integer) In Js.SplitStatements(Js.Substitute(declared.Item2, declared.Item1, args))
                     RunStatement(inner.Item1, line)
                 Next
@@ -306,6 +306,29 @@ Namespace CefSharp.WinForms
             End If
             Skipped(statement)
             Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Reads a comma-separated list of arguments: literals, and name.method(literals) on an
+        ''' object given to RegisterJsObject, which is called for the value it returns. False when
+        ''' anything else is there.
+        ''' </summary>
+        Private Function ReadArgs(text As String, ByRef args As List(Of Object)) As Boolean
+            If Js.ParseArgs(text, args) Then Return True
+            args = New List(Of Object)
+            For Each piece As Tuple(Of String, Integer) In Js.SplitStatements(text, ","c)
+                Dim one As List(Of Object) = Nothing
+                Dim m As Match = ObjectCall.Match(piece.Item1)
+                Dim target As Object = Nothing
+                If Js.ParseArgs(piece.Item1, one) AndAlso one.Count = 1 Then
+                    args.Add(one(0))
+                ElseIf m.Success AndAlso _objects.TryGetValue(m.Groups(1).Value, target) AndAlso Js.ParseArgs(m.Groups(3).Value, one) Then
+                    args.Add(CallObject(target, m.Groups(2).Value, one, piece.Item1))
+                Else
+                    Return False
+                End If
+            Next
+            Return True
         End Function
 
         Private Function CallObject(target As Object, name As String, args As List(Of Object), statement As String) As Object

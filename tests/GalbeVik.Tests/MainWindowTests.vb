@@ -241,6 +241,10 @@ Public Class MainWindowTests
                  File.Delete(page)
                  Run("__plumui.clearConsole();")
                  Assert.DoesNotContain("hello", MainUI.getConsoleContents())
+                 ' The open page is redrawn with the header alone.
+                 c = CStr(Eval("$('#consoleOutput').html()"))
+                 Assert.Contains("color:gray;font-weight:bold"">BelreRio - Javascript Output Console.</span>", c)
+                 Assert.DoesNotContain("hello", c)
                  CloseSimulators()
              End Sub)
     End Sub
