@@ -60,6 +60,7 @@ Public Class DataAccess
         Catch ex As Exception
             MsgBox("Unable to connect to database.", MsgBoxStyle.Exclamation, PlumGlobals.getAppTitle)
             Application.Exit()
+            End
         End Try
 
     End Sub
@@ -403,7 +404,7 @@ Public Class DataAccess
 
             End Using
 
-            Return True
+            Return ""
         End Get
         Set(value As String)
             Using c As New SQLiteCommand
@@ -908,11 +909,11 @@ Public Class DataAccess
         Try
             Dim reader As SQLiteDataReader = executeDataReader("SELECT PrefValue FROM GlobalPrefs WHERE PrefName = 'Lat'")
             reader.Read()
-            lat = reader("PrefValue")
+            lat = Double.Parse(reader("PrefValue"), Globalization.CultureInfo.InvariantCulture)
             reader.Close()
             reader = executeDataReader("SELECT PrefValue FROM GlobalPrefs WHERE PrefName = 'Lon'")
             reader.Read()
-            lon = reader("PrefValue")
+            lon = Double.Parse(reader("PrefValue"), Globalization.CultureInfo.InvariantCulture)
             reader.Close()
         Catch ex As Exception
 
@@ -922,8 +923,8 @@ Public Class DataAccess
 
     Public Sub setLatLon(ByVal lat As Double, ByVal lon As Double)
         Try
-            executeSQL("UPDATE GlobalPrefs SET PrefValue = " & lat & " WHERE PrefName = 'Lat'")
-            executeSQL("UPDATE GlobalPrefs SET PrefValue = " & lon & " WHERE PrefName = 'Lon'")
+            executeSQL("UPDATE GlobalPrefs SET PrefValue = " & lat.ToString(Globalization.CultureInfo.InvariantCulture) & " WHERE PrefName = 'Lat'")
+            executeSQL("UPDATE GlobalPrefs SET PrefValue = " & lon.ToString(Globalization.CultureInfo.InvariantCulture) & " WHERE PrefName = 'Lon'")
         Catch ex As Exception
 
         End Try
@@ -1112,23 +1113,23 @@ Public Class DataAccess
     Public Function showFingertipCursors() As Boolean
         If _showFingertipCursorsDirty Then
             _showFingertipCursorsDirty = False
-            Dim reader As SQLiteDataReader
-            reader = executeDataReader("SELECT * FROM GlobalPrefs WHERE PrefName = 'ShowFingerCursor'")
-            If reader.HasRows Then
-                reader.Read()
+            Using reader As SQLiteDataReader = executeDataReader("SELECT * FROM GlobalPrefs WHERE PrefName = 'ShowFingerCursor'")
+                If reader.HasRows Then
+                    reader.Read()
 
-                If reader("PrefValue") = 1 Then
+                    If reader("PrefValue") = 1 Then
+                        _showFingertipCursors = True
+                        Return True
+                    Else
+                        _showFingertipCursors = False
+                        Return False
+                    End If
+                Else
                     _showFingertipCursors = True
                     Return True
-                Else
-                    _showFingertipCursors = False
-                    Return False
-                End If
-            Else
-                _showFingertipCursors = False
-                Return True
 
-            End If
+                End If
+            End Using
 
 
         Else
@@ -1142,7 +1143,9 @@ Public Class DataAccess
         _showFingertipCursorsDirty = True
         Dim reader As SQLiteDataReader
         reader = executeDataReader("SELECT * FROM GlobalPrefs WHERE PrefName = 'ShowFingerCursor'")
-        If reader.HasRows Then
+        Dim found As Boolean = reader.HasRows
+        reader.Close()
+        If found Then
             executeSQL("UPDATE GlobalPrefs SET PrefValue = " & IIf(b, 1, 0) & " WHERE PrefName = 'ShowFingerCursor'")
         Else
             executeSQL("INSERT INTO GlobalPrefs (PrefValue, PrefName) VALUES (" & IIf(b, 1, 0) & "," & "'ShowFingerCursor')")
@@ -1153,7 +1156,9 @@ Public Class DataAccess
         _simTouchEventsDirty = True
         Dim reader As SQLiteDataReader
         reader = executeDataReader("SELECT * FROM GlobalPrefs WHERE PrefName = 'SimTouchEvents'")
-        If reader.HasRows Then
+        Dim found As Boolean = reader.HasRows
+        reader.Close()
+        If found Then
             executeSQL("UPDATE GlobalPrefs SET PrefValue = " & IIf(b, 1, 0) & " WHERE PrefName = 'SimTouchEvents'")
         Else
             executeSQL("INSERT INTO GlobalPrefs (PrefValue, PrefName) VALUES (" & IIf(b, 1, 0) & "," & "'SimTouchEvents')")

@@ -40,14 +40,14 @@ Public Class GenericUI
             .PageCacheDisabled = False
             .PluginsDisabled = True
             .AcceleratedCompositingEnabled = False
-            .FileAccessFromFileUrlsAllowed = True
+            .FileAccessFromFileUrlsAllowed = False
             .JavaDisabled = True
             .JavaScriptAccessClipboardDisallowed = True
             .JavaScriptDisabled = False
-            .WebSecurityDisabled = True
+            .WebSecurityDisabled = False
             .UserStyleSheetEnabled = True
-            .UniversalAccessFromFileUrlsAllowed = True
-            .XssAuditorEnabled = False
+            .UniversalAccessFromFileUrlsAllowed = False
+            .XssAuditorEnabled = True
             .DefaultFontSize = 16
             Dim styleSheet As String = "body {-webkit-user-select: none} body {-webkit-user-drag: none} body {cursor: default} ::-webkit-scrollbar {width: 12px;} ::-webkit-scrollbar-track {-webkit-box-shadow: inset 0 0 6px rgba(0,0,0,0.3); -webkit-border-radius: 10px; border-radius: 10px;} ::-webkit-scrollbar-thumb {-webkit-border-radius: 10px;border-radius: 10px;background: rgba(0,0,0,.5); -webkit-box-shadow: inset 0 0 6px rgba(0,0,0,0.5); } ::-webkit-scrollbar-thumb:window-inactive {background: rgba(0,0,0,0.4); }"
             .UserStyleSheetLocation = "data:text/css;charset=utf-8;base64," & EncodeTo64(styleSheet)
@@ -61,7 +61,7 @@ Public Class GenericUI
     End Sub
 
     Private Sub _wv_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles wv.PropertyChanged
-        If (e.PropertyName.ToLower = "isbrowserinitialized") Then
+        If (e.PropertyName.ToLowerInvariant = "isbrowserinitialized") Then
             If (Me.wv.IsBrowserInitialized = True) Then
                 Me.doJavascriptBindings()
                 Me.wv.MenuHandler = Me
@@ -69,7 +69,7 @@ Public Class GenericUI
             End If
         End If
 
-        If (e.PropertyName.ToLower = "isloading") Then
+        If (e.PropertyName.ToLowerInvariant = "isloading") Then
             If (Me.wv.IsLoading = False) Then
                 Dim m As New safeShow(AddressOf doDocumentComplete)
                 Me.wv.BeginInvoke(m)

@@ -209,7 +209,7 @@ Public Class MainUIHandler
         For Each s In _consoleContents
             c += Replace(s, Chr(34), "'") & "<br>"
         Next
-        wv.ExecuteScript("updateConsole(" & Chr(34) & c & Chr(34) & ");")
+        wv.ExecuteScript("updateConsole(" & Chr(34) & System.Web.HttpUtility.JavaScriptStringEncode(c) & Chr(34) & ");")
 
     End Sub
 
@@ -292,7 +292,7 @@ Public Class MainUIHandler
 
     Private Sub _wv_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles wv.PropertyChanged
 
-        If e.PropertyName.ToLower = "isbrowserinitialized" Then
+        If e.PropertyName.ToLowerInvariant = "isbrowserinitialized" Then
             If wv.IsBrowserInitialized Then
                 doJavascriptBindings()
                 wv.MenuHandler = Me
@@ -301,7 +301,7 @@ Public Class MainUIHandler
             End If
         End If
 
-        If e.PropertyName.ToLower = "isloading" Then
+        If e.PropertyName.ToLowerInvariant = "isloading" Then
 
             If Not wv.IsLoading Then
                 Dim z As safeShow = New safeShow(AddressOf doDocumentComplete)
@@ -417,7 +417,7 @@ Public Class MainUIHandler
                 If Not _showedSSDirResetMsg Then
                     If ssDirWasJustReset Then
                         _showedSSDirResetMsg = True
-                        wv.ExecuteScript("$('#ssDirDetails').text('Quick screen shot directory set to " & Replace(dataAccess.screenShotDir, "\", "\\") & "');")
+                        wv.ExecuteScript("$('#ssDirDetails').text('Quick screen shot directory set to " & System.Web.HttpUtility.JavaScriptStringEncode(dataAccess.screenShotDir) & "');")
                         wv.ExecuteScript("$('#ssDirMsg').show();")
                     End If
                 End If
@@ -528,6 +528,7 @@ Public Class MainUIHandler
                     Dim thumbCopy As Object
                     thumbCopy = bm.Clone()
                     p.Image = thumbCopy
+                    p.Tag = f
                     p.Visible = True
 
                     If f.Opacity = 0.0 Then
@@ -652,7 +653,7 @@ Public Class MainUIHandler
         html += "</li>"
 
         html += "<li class='" & IIf(page = PAGE_GPS, "active", "") & "'>"
-        html += "<a href='http://www.vendor.example/ems2012a/map2.html'>GPS</a>"
+        html += "<a href='https://www.vendor.example/ems2012a/map2.html'>GPS</a>"
         html += "</li>"
 
         html += "<li class='" & IIf(page = PAGE_CONSOLE, "active", "") & "'>"
@@ -882,7 +883,7 @@ Public Class MainUIHandler
             wv.ExecuteScript("$('#chkTouchEvents').prop('checked', false);")
         End If
 
-        wv.ExecuteScript("$('#defaultPage').val('" & dataAccess.defaultPage & "');")
+        wv.ExecuteScript("$('#defaultPage').val('" & System.Web.HttpUtility.JavaScriptStringEncode(dataAccess.defaultPage) & "');")
 
         updateRefreshDirsList()
         updateSSDirList()
@@ -1093,7 +1094,7 @@ Public Class MainUIHandler
 
         wv.ExecuteScript("$('#favsList').html(" & Chr(34) & html & Chr(34) & ");")
 
-        If i > 0 Then
+        If i > 1 Then
             wv.ExecuteScript("$('#favsList').show();")
         Else
             wv.ExecuteScript("$('#favsList').hide();")
@@ -1109,8 +1110,8 @@ Public Class MainUIHandler
 
         Dim f As favorite = dataAccess.loadFav(id)
 
-        wv.ExecuteScript("$('#editFavName').val(" & Chr(34) & f.favName & Chr(34) & ");")
-        wv.ExecuteScript("$('#editFavURL').val(" & Chr(34) & f.URL & Chr(34) & ");")
+        wv.ExecuteScript("$('#editFavName').val(" & Chr(34) & System.Web.HttpUtility.JavaScriptStringEncode(f.favName) & Chr(34) & ");")
+        wv.ExecuteScript("$('#editFavURL').val(" & Chr(34) & System.Web.HttpUtility.JavaScriptStringEncode(f.URL) & Chr(34) & ");")
 
         wv.ExecuteScript("$('#dialogEditFav').modal({backdrop: true, keyboard:true});")
 
@@ -1371,7 +1372,7 @@ Public Class MainUIHandler
                 df = "false"
             End If
 
-            wv.ExecuteScript("$('#responsiveRez').append(new Option(" & Chr(34) & r.width & " x " & r.height & o & Chr(34) & "," & Chr(34) & r.id & Chr(34) & "," & Chr(34) & df & Chr(34) & "));")
+            wv.ExecuteScript("$('#responsiveRez').append(new Option(" & Chr(34) & r.width & " x " & r.height & System.Web.HttpUtility.JavaScriptStringEncode(o) & Chr(34) & "," & Chr(34) & r.id & Chr(34) & "," & Chr(34) & df & Chr(34) & "));")
 
             i += 1
         Next

@@ -222,7 +222,7 @@ Public Class ResponsiveHandler
     End Sub
     Private Sub _wv_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles wv.PropertyChanged
 
-        If e.PropertyName.ToLower = "isbrowserinitialized" Then
+        If e.PropertyName.ToLowerInvariant = "isbrowserinitialized" Then
             If wv.IsBrowserInitialized Then
                 doJavascriptBindings()
                 ' Handlers are attached only once the browser exists. activateCurrentTab attaches
@@ -242,7 +242,7 @@ Public Class ResponsiveHandler
                 _needPolyfills = False
             End If
         End If
-        If e.PropertyName.ToLower = "isloading" Then
+        If e.PropertyName.ToLowerInvariant = "isloading" Then
             ' loaded is cleared on every loading change and set again only at the end of
             ' doDocumentComplete.
             loaded = False
@@ -605,16 +605,16 @@ Public Class ResponsiveHandler
         End If
     End Sub
     ''' <summary>
-    ''' Returns True whatever the dialog result, so the request goes on with whatever user and
-    ''' password the dialog holds.
+    ''' Returns True only when the dialog is answered with OK; Cancel or closing it cancels the request.
     ''' </summary>
     Public Function GetAuthCredentials(ByVal browser As CefSharp.IWebBrowser, ByVal isProxy As Boolean, ByVal host As String, ByVal port As Integer, ByVal realm As String, ByVal scheme As String, ByRef username As String, ByRef password As String) As Boolean Implements CefSharp.IRequestHandler.GetAuthCredentials
         Dim authForm As New frmAuth
         authForm.Label3.Text = "The server " & host & " requires a username and password."
-        authForm.ShowDialog()
+        Dim answered As Boolean = authForm.ShowDialog() = DialogResult.OK
         username = authForm.user
         password = authForm.password
-        Return True
+        authForm.Dispose()
+        Return answered
     End Function
     Public Function GetDownloadHandler(ByVal browser As CefSharp.IWebBrowser, ByVal mimeType As String, ByVal fileName As String, ByVal contentLength As Long, ByRef handler As CefSharp.IDownloadHandler) As Boolean Implements CefSharp.IRequestHandler.GetDownloadHandler
         Return False

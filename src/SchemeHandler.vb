@@ -21,7 +21,7 @@ Public Class SchemeHandler
         ' Test scheme url = ep://test
         ' url does not include a resource name
 
-        If InStr(request.Url, "ep://test") Then
+        If uri.Host = "test" OrElse uri.Host = "test.html" Then
             src = "test.html"
         End If
 
@@ -39,7 +39,7 @@ Public Class SchemeHandler
                 System.Diagnostics.Process.Start("http://support.vendor.example/home")
                 mimeType = "text/html"
                 Return (False)
-            Case "ep://PLUM_HOME.html".ToLower
+            Case "ep://PLUM_HOME.html/".ToLower
                 System.Diagnostics.Process.Start("http://www.vendor.example")
                 mimeType = "text/html"
                 Return (False)

@@ -1,9 +1,9 @@
 Public Class frmMain
-    Private Delegate Sub safeActivateFormDelegate(ByVal idx As Integer)
+    Private Delegate Sub safeActivateFormDelegate(ByVal f As Form)
     Private Delegate Sub safeAppFocus()
-    Private Delegate Sub safeCloseFormDelegate(ByVal idx As Integer)
-    Private Delegate Sub safeHideFormDelegate(ByVal idx As Integer)
-    Private Delegate Sub safeShowFormDelegate(ByVal idx As Integer)
+    Private Delegate Sub safeCloseFormDelegate(ByVal f As Form)
+    Private Delegate Sub safeHideFormDelegate(ByVal f As Form)
+    Private Delegate Sub safeShowFormDelegate(ByVal f As Form)
 
     Private Sub frmMain_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         If commandLineLaunch = True Then Me.WindowState = FormWindowState.Minimized
@@ -13,41 +13,40 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Each thumbnail's number is its index into OpenForms, so PictureBox7 stands for OpenForms(7);
+    ''' Each thumbnail's Tag is the window it shows (setupGroupPage sets it), so a window closed
+    ''' before the thumbnails are laid out again changes no other thumbnail's window;
     ''' Hide and Show are enabled one at a time, based on whether that window's Opacity is 0.
     ''' </summary>
     Private Sub ContextMenuStrip1_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
-        Dim brID As Integer = Val(Replace(ContextMenuStrip1.SourceControl.Name, "PictureBox", ""))
-        HideToolStripMenuItem.Enabled = My.Application.OpenForms(brID).Opacity <> 0
-        ShowToolStripMenuItem.Enabled = My.Application.OpenForms(brID).Opacity = 0
+        Dim sim As Form = ContextMenuStrip1.SourceControl.Tag
+        HideToolStripMenuItem.Enabled = sim.Opacity <> 0
+        ShowToolStripMenuItem.Enabled = sim.Opacity = 0
     End Sub
 
     Private Sub GotoThisSimulatorToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles GotoThisSimulatorToolStripMenuItem.Click
-        ' Closing a form removes it from OpenForms, so every later window's index drops by one
-        ' while its thumbnail name stays the same.
-        Dim brID As Integer = Val(Replace(ContextMenuStrip1.SourceControl.Name, "PictureBox", ""))
+        Dim sim As Form = ContextMenuStrip1.SourceControl.Tag
         CType(tblInstances.Controls(ContextMenuStrip1.SourceControl.Name), PictureBox).BackColor = Color.White
         Dim d As New safeActivateFormDelegate(AddressOf safeActivateForm)
         ' BeginInvoke queues the call on the thread that owns the simulator form and returns
         ' without waiting.
-        My.Application.OpenForms(brID).BeginInvoke(d, brID)
+        sim.BeginInvoke(d, sim)
 
     End Sub
 
-    Private Sub safeActivateForm(idx As Integer)
+    Private Sub safeActivateForm(f As Form)
         ' Opacity runs from 0 to 1, so 100 is clamped to fully opaque.
-        My.Application.OpenForms(idx).Opacity = 100
-        My.Application.OpenForms(idx).Activate()
+        f.Opacity = 100
+        f.Activate()
     End Sub
 
     Private Sub CloseToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CloseToolStripMenuItem.Click
-        Dim brID As Integer = Val(Replace(ContextMenuStrip1.SourceControl.Name, "PictureBox", ""))
+        Dim sim As Form = ContextMenuStrip1.SourceControl.Tag
         Dim d As New safeCloseFormDelegate(AddressOf safeCloseForm)
-        My.Application.OpenForms(brID).BeginInvoke(d, brID)
+        sim.BeginInvoke(d, sim)
     End Sub
 
-    Private Sub safeCloseForm(idx As Integer)
-        My.Application.OpenForms(idx).Close()
+    Private Sub safeCloseForm(f As Form)
+        f.Close()
     End Sub
 
     Private Sub picClick(sender As System.Object, e As System.EventArgs) Handles PictureBox1.DoubleClick, PictureBox2.DoubleClick,
@@ -60,7 +59,8 @@ Public Class frmMain
         If brID = 0 Then Exit Sub
         CType(tblInstances.Controls.Item(sender.Name), PictureBox).BackColor = Color.White
         Dim d As New safeActivateFormDelegate(AddressOf safeActivateForm)
-        My.Application.OpenForms(brID).BeginInvoke(d, brID)
+        Dim sim As Form = sender.Tag
+        sim.BeginInvoke(d, sim)
     End Sub
 
     Private Sub HideToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles HideToolStripMenuItem.Click
@@ -69,17 +69,18 @@ Public Class frmMain
         ' Red marks a hidden window; Activate and Show set the thumbnail back to white.
         CType(tblInstances.Controls("PictureBox" & CStr(brID)), PictureBox).BackColor = Color.Red
         Dim d As New safeHideFormDelegate(AddressOf safeHideForm)
-        My.Application.OpenForms(brID).BeginInvoke(d, brID)
+        Dim sim As Form = ContextMenuStrip1.SourceControl.Tag
+        sim.BeginInvoke(d, sim)
     End Sub
 
-    Private Sub safeHideForm(idx As Integer)
+    Private Sub safeHideForm(f As Form)
         ' The window is made fully transparent rather than hidden, and the menu's Hide and Show
         ' state is read back from this Opacity.
-        My.Application.OpenForms(idx).Opacity = 0
+        f.Opacity = 0
     End Sub
 
-    Private Sub safeShowForm(idx As Integer)
-        My.Application.OpenForms(idx).Opacity = 100
+    Private Sub safeShowForm(f As Form)
+        f.Opacity = 100
     End Sub
 
 
@@ -88,6 +89,7 @@ Public Class frmMain
         If brID = 0 Then Exit Sub
         CType(tblInstances.Controls("PictureBox" & CStr(brID)), PictureBox).BackColor = Color.White
         Dim d As New safeShowFormDelegate(AddressOf safeShowForm)
-        My.Application.OpenForms(brID).BeginInvoke(d, brID)
+        Dim sim As Form = ContextMenuStrip1.SourceControl.Tag
+        sim.BeginInvoke(d, sim)
     End Sub
 End Class

@@ -150,7 +150,7 @@ Public Class frmResponsive
         ' unchanged.
         If _core.wv.IsBrowserInitialized Then
             zoom += inc
-            _core.wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            _core.wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
     End Sub
 
@@ -160,7 +160,7 @@ Public Class frmResponsive
             ' example, at 0.1 with a step of 0.1 nothing changes.
             If zoom > inc Then
                 zoom -= inc
-                _core.wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+                _core.wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
             End If
         End If
     End Sub
@@ -169,7 +169,7 @@ Public Class frmResponsive
         If _core.wv.IsBrowserInitialized Then
             If zoom = 1.0 Then Exit Sub
             zoom = 1.0
-            _core.wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            _core.wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
     End Sub
 
@@ -179,7 +179,7 @@ Public Class frmResponsive
     ''' </summary>
     Private Sub _core_documentComplete() Handles _core.documentComplete
         If zoom <> 1.0 Then
-            _core.wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            _core.wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
         _core.wv.Top = _core.saveTop
     End Sub
@@ -539,9 +539,12 @@ Public Class frmResponsive
             Exit Sub
         End If
         PlumGlobals.threadBusy = True
-        ' For example, c = 3 writes thumb3.png in the cache folder.
-        saveScreenShot(PlumGlobals.dataAccess.getCachePath() & "\" & "thumb" & CStr(c) & ".png", True)
-        PlumGlobals.threadBusy = False
+        Try
+            ' For example, c = 3 writes thumb3.png in the cache folder.
+            saveScreenShot(PlumGlobals.dataAccess.getCachePath() & "\" & "thumb" & CStr(c) & ".png", True)
+        Finally
+            PlumGlobals.threadBusy = False
+        End Try
     End Sub
 
     Private Sub ToolStripMenuItem8_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem8.Click

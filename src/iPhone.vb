@@ -304,7 +304,7 @@ Public Class iPhone
     Public Sub zoomIn(ByVal inc As Double) Implements ISimulator.zoomIn
         If wv.IsBrowserInitialized Then
             zoom += inc
-            wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
         updateCaption()
     End Sub
@@ -313,7 +313,7 @@ Public Class iPhone
         ' Only steps down while zoom is above the increment, so zoom never reaches zero.
         If wv.IsBrowserInitialized AndAlso zoom > inc Then
             zoom -= inc
-            wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
         updateCaption()
     End Sub
@@ -321,13 +321,13 @@ Public Class iPhone
     Public Sub resetZoom() Implements ISimulator.resetZoom
         If wv.IsBrowserInitialized AndAlso zoom <> 1.0 Then
             zoom = 1.0
-            wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
         updateCaption()
     End Sub
 
     Private Sub wv_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs) Handles wv.PropertyChanged
-        If e.PropertyName.ToLower = "isbrowserinitialized" Then
+        If e.PropertyName.ToLowerInvariant = "isbrowserinitialized" Then
             If wv.IsBrowserInitialized Then
                 _geo = New GeoBind(Me)
                 wv.RegisterJsObject("__plumgps", _geo)
@@ -349,7 +349,7 @@ Public Class iPhone
                 _needPolyfills = False
             End If
         End If
-        If e.PropertyName.ToLower = "isloading" Then
+        If e.PropertyName.ToLowerInvariant = "isloading" Then
             _loaded = False
             If wv.IsLoading = False Then
                 wv.BeginInvoke(New safeGenericDelegate(AddressOf doDocumentComplete))
@@ -379,7 +379,7 @@ Public Class iPhone
         _forward.Enabled = wv.CanGoForward
         ' A new document drops the body style, so a non-default zoom is written again.
         If zoom <> 1.0 Then
-            wv.ExecuteScript("document.body.style.zoom = " & zoom & ";")
+            wv.ExecuteScript("document.body.style.zoom = " & zoom.ToString(Globalization.CultureInfo.InvariantCulture) & ";")
         End If
         _loaded = True
         plumUtils.doStdDocComplete(wv, Me)
@@ -415,8 +415,11 @@ Public Class iPhone
             Exit Sub
         End If
         PlumGlobals.threadBusy = True
-        saveScreenShot(PlumGlobals.dataAccess.getCachePath() & "\" & "thumb" & CStr(c) & ".png", True)
-        PlumGlobals.threadBusy = False
+        Try
+            saveScreenShot(PlumGlobals.dataAccess.getCachePath() & "\" & "thumb" & CStr(c) & ".png", True)
+        Finally
+            PlumGlobals.threadBusy = False
+        End Try
     End Sub
 
 #End Region
@@ -501,10 +504,11 @@ Public Class iPhone
     Public Function GetAuthCredentials(ByVal browser As CefSharp.IWebBrowser, ByVal isProxy As Boolean, ByVal host As String, ByVal port As Integer, ByVal realm As String, ByVal scheme As String, ByRef username As String, ByRef password As String) As Boolean Implements CefSharp.IRequestHandler.GetAuthCredentials
         Dim authForm As New frmAuth
         authForm.Label3.Text = "The server " & host & " requires a username and password."
-        authForm.ShowDialog()
+        Dim answered As Boolean = authForm.ShowDialog() = DialogResult.OK
         username = authForm.user
         password = authForm.password
-        Return True
+        authForm.Dispose()
+        Return answered
     End Function
 
     Public Function GetDownloadHandler(ByVal browser As CefSharp.IWebBrowser, ByVal mimeType As String, ByVal fileName As String, ByVal contentLength As Long, ByRef handler As CefSharp.IDownloadHandler) As Boolean Implements CefSharp.IRequestHandler.GetDownloadHandler

@@ -23,7 +23,7 @@ Module plumUtils
     End Function
 
     Public Function LoWord(ByVal word As Integer) As Int16
-        Return CShort(word And &H7FFF)
+        Return CShort((word << 16) >> 16)
     End Function
 
     Public Function HiWord(ByVal word As Integer) As Int16
@@ -286,7 +286,7 @@ Module plumUtils
             .DeveloperToolsDisabled = Not device.EnableDeveloperTools
             .LocalStorageDisabled = Not device.EnableLocalStorage
             .JavaScriptDisabled = Not device.EnableJavaScript
-            .WebSecurityDisabled = True 'needed to render maps plugin
+            .WebSecurityDisabled = False
             .WebGlDisabled = Not device.EnableWebGL
             .DatabasesDisabled = Not device.EnableHTML5Databases
             .PluginsDisabled = Not device.EnableFlash
@@ -374,10 +374,13 @@ Module plumUtils
                 memoryGraphics.Dispose()
                 web_view.DrawToBitmap(bmp, web_view.ClientRectangle)
                 g.ReleaseHdc(dc1)
+                g.Dispose()
                 Return (bmp)
             End Try
             g.ReleaseHdc(dc1)
             memoryGraphics.ReleaseHdc(dc2)
+            g.Dispose()
+            memoryGraphics.Dispose()
 
             Return (bmp)
         End If

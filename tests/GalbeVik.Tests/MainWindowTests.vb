@@ -224,13 +224,14 @@ Public Class MainWindowTests
         OnUI(Sub()
                  StartApp()
                  Dim sim As Form = Launch(6)
-                 ViewOf(sim).ExecuteScript("console.log('<b>hello</b>'); console.log('<EP_PRIVATE> secret');")
+                 ViewOf(sim).ExecuteScript("console.log('<b>hello</b>'); console.log('<EP_PRIVATE> secret'); console.log('C:\\dir\\new');")
                  ShowPage("ep://console.html")
                  ' The console page shows the gray span as markup and the message's own markup as text.
                  Dim c As String = CStr(Eval("$('#consoleOutput').html()"))
                  Assert.Contains("<span style=""color:gray"">ep://test.html(1): </span>&lt;b&gt;hello&lt;/b&gt;", c)
                  Assert.DoesNotContain("&amp;lt;", c)
                  Assert.DoesNotContain("secret", c)
+                 Assert.Contains("C:\dir\new", c)
 
                  ' A page's inline script logs too, with its line in the page.
                  Dim page As String = Path.Combine(Path.GetTempPath(), "console-page.html")
@@ -256,10 +257,11 @@ Public Class MainWindowTests
                  CloseSimulators()
                  Launch(6)
                  Launch(4)
+                 Launch(6)
                  ShowPage("ep://group-control.html")
-                 Assert.Equal("2 Active Simulator Instances", Eval("$('#activeMsg').text()"))
-                 Assert.True(main.PictureBox2.Visible AndAlso main.PictureBox2.Image IsNot Nothing)
-                 Assert.False(main.PictureBox3.Visible)
+                 Assert.Equal("3 Active Simulator Instances", Eval("$('#activeMsg').text()"))
+                 Assert.True(main.PictureBox3.Visible AndAlso main.PictureBox3.Image IsNot Nothing)
+                 Assert.False(main.PictureBox4.Visible)
 
                  OpenMenu(main.ContextMenuStrip1, main.PictureBox1)
                  main.HideToolStripMenuItem.PerformClick()
@@ -270,10 +272,16 @@ Public Class MainWindowTests
                  main.ShowToolStripMenuItem.PerformClick()
                  Pump()
                  Assert.Equal(1.0, Application.OpenForms(1).Opacity)
+                 ' Hide on the third thumbnail, before the page lays them out again after the second
+                 ' window closes, still hides the third window.
+                 Dim third As Form = Simulators()(2).frm
                  OpenMenu(main.ContextMenuStrip1, main.PictureBox2)
                  main.CloseToolStripMenuItem.PerformClick()
+                 OpenMenu(main.ContextMenuStrip1, main.PictureBox3)
+                 main.HideToolStripMenuItem.PerformClick()
                  Pump()
-                 Assert.Single(Simulators())
+                 Assert.Equal(2, Simulators().Count)
+                 Assert.Equal(0.0, third.Opacity)
 
                  Run("__plumui.closeAll();")
                  Assert.Equal(True, Eval("$('#dialogCloseAll').is(':visible')"))
@@ -287,14 +295,23 @@ Public Class MainWindowTests
     Public Sub GpsLocationIsStoredResetAndAnsweredToASimulator()
         OnUI(Sub()
                  StartApp()
-                 Run("__plumui.setLocation(10.5, -20.25);")
-                 Assert.Equal(10.5, CDbl(Eval("__plumui.getUserLat();")))
-                 Assert.Equal(-20.25, CDbl(Eval("__plumui.getUserLon();")))
-                 Dim page As New ScriptSink
-                 Call New GeoBind(page).geo()
-                 Assert.Contains("__p.coords.latitude = 10.5;__p.coords.longitude = -20.25;__pg.cb(__p);", page.script)
-                 Run("__plumui.resetLatLon();")
-                 Assert.Equal(32.802152850685715, CDbl(Eval("__plumui.getUserLat();")), 9)
+                 ShowPage("ep://main.html")
+                 Assert.Contains("https://www.vendor.example/ems2012a/map2.html", CStr(Eval("$('#nav').html()")))
+                 ' The position is stored and read back under a comma-decimal culture too.
+                 Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                 Try
+                     Run("__plumui.setLocation(10.5, -20.25);")
+                     Assert.Equal(10.5, CDbl(Eval("__plumui.getUserLat();")))
+                     Assert.Equal(-20.25, CDbl(Eval("__plumui.getUserLon();")))
+                     Dim page As New ScriptSink
+                     Call New GeoBind(page).geo()
+                     Assert.Contains("__p.coords.latitude = 10.5;__p.coords.longitude = -20.25;__pg.cb(__p);", page.script)
+                     Run("__plumui.resetLatLon();")
+                     Assert.Equal(32.802152850685715, CDbl(Eval("__plumui.getUserLat();")), 9)
+                 Finally
+                     Threading.Thread.CurrentThread.CurrentCulture = culture
+                 End Try
              End Sub)
     End Sub
 

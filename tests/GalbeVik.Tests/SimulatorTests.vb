@@ -87,6 +87,14 @@ Public Class SimulatorTests
                      Assert.True(wv.LifeSpanHandler.OnBeforePopup(wv, "http://" & base & "/popup", 0, 0, 0, 0))
                      Assert.True(WaitFor(Function() wv.Title = "/popup"))
 
+                     ' Cancel sends no login: the server is not asked again.
+                     Dim asked As Integer = agents.Count
+                     WhenDialog(Sub(f) Press(f, "Cancel"))
+                     sim.navigate("http://" & base & "/secret")
+                     Assert.True(WaitFor(Function() wv.Title = "/secret"))
+                     Assert.Equal(asked + 1, agents.Count)
+                     Assert.Empty(logins)
+
                      WhenDialog(Sub(f)
                                     Dim a As frmAuth = DirectCast(f, frmAuth)
                                     a.TextBox1.Text = "ann"
@@ -120,6 +128,17 @@ Public Class SimulatorTests
                  Assert.Equal(1.01, sim.zoom, 5)
                  keys.OnKeyEvent(wv, KeyType.RawKeyDown, 187, 2, False, False)
                  Assert.Equal(1.0, sim.zoom, 5)
+                 ' The page gets the zoom as a script number under a comma-decimal culture too.
+                 Dim log As New IO.StringWriter
+                 Dim listener As New TextWriterTraceListener(log)
+                 Trace.Listeners.Add(listener)
+                 Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                 keys.OnKeyEvent(wv, KeyType.RawKeyDown, 38, 2, False, False)
+                 Threading.Thread.CurrentThread.CurrentCulture = culture
+                 Trace.Listeners.Remove(listener)
+                 Assert.Contains("document.body.style.zoom = 1.01", log.ToString())
+                 keys.OnKeyEvent(wv, KeyType.RawKeyDown, 187, 2, False, False)
 
                  dataAccess.addFav("hotkey", "ep://test.html?fav")
                  Dim n As Integer = dataAccess.getFavorites().Count
@@ -270,8 +289,13 @@ Public Class SimulatorTests
                  StartApp()
                  Dim f As New Form
                  f.Show()
+                 ' Under a culture with a dotless i the view still gets its handlers.
+                 Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
                  Dim ui As New GenericUI(f)
+                 Threading.Thread.CurrentThread.CurrentCulture = culture
                  Assert.Same(f, ui.wv.Parent)
+                 Assert.Same(ui, ui.wv.MenuHandler)
                  ui.Navigate("ep://test.html")
                  Assert.True(WaitFor(Function() ui.wv.Address = "ep://test.html" AndAlso Not ui.wv.IsLoading))
                  Assert.False(String.IsNullOrEmpty(ui.wv.Title))
