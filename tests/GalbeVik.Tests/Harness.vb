@@ -122,6 +122,30 @@ Public Module Harness
         Return t
     End Function
 
+    ''' <summary>Runs act under the named culture on this thread, then puts the thread's culture back.</summary>
+    Public Sub InCulture(ByVal name As String, ByVal act As Action)
+        Dim before As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(name)
+        Try
+            act()
+        Finally
+            Thread.CurrentThread.CurrentCulture = before
+        End Try
+    End Sub
+
+    ''' <summary>What the trace log is given while act runs (the browser stand-in writes there each statement it skips).</summary>
+    Public Function Traced(ByVal act As Action) As String
+        Dim log As New StringWriter
+        Dim listener As New TextWriterTraceListener(log)
+        Trace.Listeners.Add(listener)
+        Try
+            act()
+        Finally
+            Trace.Listeners.Remove(listener)
+        End Try
+        Return log.ToString()
+    End Function
+
     ''' <summary>The simulators open now, newest last.</summary>
     Public Function Simulators() As List(Of ISimulator)
         Return Application.OpenForms.OfType(Of ISimulator).ToList()

@@ -298,20 +298,16 @@ Public Class MainWindowTests
                  ShowPage("ep://main.html")
                  Assert.Contains("https://www.vendor.example/ems2012a/map2.html", CStr(Eval("$('#nav').html()")))
                  ' The position is stored and read back under a comma-decimal culture too.
-                 Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-                 Try
-                     Run("__plumui.setLocation(10.5, -20.25);")
-                     Assert.Equal(10.5, CDbl(Eval("__plumui.getUserLat();")))
-                     Assert.Equal(-20.25, CDbl(Eval("__plumui.getUserLon();")))
-                     Dim page As New ScriptSink
-                     Call New GeoBind(page).geo()
-                     Assert.Contains("__p.coords.latitude = 10.5;__p.coords.longitude = -20.25;__pg.cb(__p);", page.script)
-                     Run("__plumui.resetLatLon();")
-                     Assert.Equal(32.802152850685715, CDbl(Eval("__plumui.getUserLat();")), 9)
-                 Finally
-                     Threading.Thread.CurrentThread.CurrentCulture = culture
-                 End Try
+                 InCulture("de-DE", Sub()
+                                        Run("__plumui.setLocation(10.5, -20.25);")
+                                        Assert.Equal(10.5, CDbl(Eval("__plumui.getUserLat();")))
+                                        Assert.Equal(-20.25, CDbl(Eval("__plumui.getUserLon();")))
+                                        Dim page As New ScriptSink
+                                        Call New GeoBind(page).geo()
+                                        Assert.Contains("__p.coords.latitude = 10.5;__p.coords.longitude = -20.25;__pg.cb(__p);", page.script)
+                                        Run("__plumui.resetLatLon();")
+                                        Assert.Equal(32.802152850685715, CDbl(Eval("__plumui.getUserLat();")), 9)
+                                    End Sub)
              End Sub)
     End Sub
 

@@ -59,19 +59,17 @@ Public Class SimulatorTests
                      Dim wv As WinForms.WebView = ViewOf(sim)
                      Dim base As String = "127.0.0.1:" & port
 
-                     Dim log As New IO.StringWriter
-                     Dim listener As New TextWriterTraceListener(log)
-                     Trace.Listeners.Add(listener)
-                     sim.TextBox1.Text = base & "/one"
-                     stdAddressBarKeyUp(sim.uniqueID, sim, sim.TextBox1, New KeyEventArgs(Keys.Enter))
-                     Assert.True(WaitFor(Function() wv.Title = "/one"), wv.Address & " " & wv.Title)
+                     Dim log As String = Traced(Sub()
+                                                    sim.TextBox1.Text = base & "/one"
+                                                    stdAddressBarKeyUp(sim.uniqueID, sim, sim.TextBox1, New KeyEventArgs(Keys.Enter))
+                                                    Assert.True(WaitFor(Function() wv.Title = "/one"), wv.Address & " " & wv.Title)
+                                                End Sub)
                      Assert.Equal("http://" & base & "/one", wv.Address)
                      Assert.Equal(dataAccess.loadDevice(6).UserAgentString, agents.Last())
                      ' The page is told the agent and given the geolocation polyfill and the touch emulation.
-                     Trace.Listeners.Remove(listener)
-                     Assert.Contains("navigator.userAgent = """ & agents.Last() & """", log.ToString())
-                     Assert.Contains("window.navigator.geolocation.getCurrentPosition = function(cb) {__pg.cb = cb;__plumgps.geo();}", log.ToString())
-                     Assert.Contains("is_touch_device", log.ToString())
+                     Assert.Contains("navigator.userAgent = """ & agents.Last() & """", log)
+                     Assert.Contains("window.navigator.geolocation.getCurrentPosition = function(cb) {__pg.cb = cb;__plumgps.geo();}", log)
+                     Assert.Contains("is_touch_device", log)
 
                      ' The menu's user agent goes with the next request.
                      Dim ua As userAgent = sim.ToolStripComboBoxUA.Items.Cast(Of userAgent).Single(Function(u) u.id = 2)
@@ -129,15 +127,8 @@ Public Class SimulatorTests
                  keys.OnKeyEvent(wv, KeyType.RawKeyDown, 187, 2, False, False)
                  Assert.Equal(1.0, sim.zoom, 5)
                  ' The page gets the zoom as a script number under a comma-decimal culture too.
-                 Dim log As New IO.StringWriter
-                 Dim listener As New TextWriterTraceListener(log)
-                 Trace.Listeners.Add(listener)
-                 Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-                 keys.OnKeyEvent(wv, KeyType.RawKeyDown, 38, 2, False, False)
-                 Threading.Thread.CurrentThread.CurrentCulture = culture
-                 Trace.Listeners.Remove(listener)
-                 Assert.Contains("document.body.style.zoom = 1.01", log.ToString())
+                 Dim log As String = Traced(Sub() InCulture("de-DE", Sub() keys.OnKeyEvent(wv, KeyType.RawKeyDown, 38, 2, False, False)))
+                 Assert.Contains("document.body.style.zoom = 1.01", log)
                  keys.OnKeyEvent(wv, KeyType.RawKeyDown, 187, 2, False, False)
 
                  dataAccess.addFav("hotkey", "ep://test.html?fav")
@@ -290,10 +281,8 @@ Public Class SimulatorTests
                  Dim f As New Form
                  f.Show()
                  ' Under a culture with a dotless i the view still gets its handlers.
-                 Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
-                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("tr-TR")
-                 Dim ui As New GenericUI(f)
-                 Threading.Thread.CurrentThread.CurrentCulture = culture
+                 Dim ui As GenericUI = Nothing
+                 InCulture("tr-TR", Sub() ui = New GenericUI(f))
                  Assert.Same(f, ui.wv.Parent)
                  Assert.Same(ui, ui.wv.MenuHandler)
                  ui.Navigate("ep://test.html")
