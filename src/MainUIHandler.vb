@@ -42,11 +42,11 @@ Public Class MainUIHandler
 
         doNewWebViewInstance()
 
-        initialzeConsole()
+        initializeConsole()
 
     End Sub
 
-    Private Sub initialzeConsole()
+    Private Sub initializeConsole()
         _consoleContents = Nothing
         _consoleContents = New ArrayList
         _consoleContents.Add("<span style='color:gray;font-weight:bold'>BelreRio - Javascript Output Console.</span>")
@@ -63,7 +63,7 @@ Public Class MainUIHandler
 
     '  Call this from a J/S context to clear the console
     Public Sub clearConsole()
-        initialzeConsole()
+        initializeConsole()
     End Sub
 
     ' Launches a new ISimulator
@@ -1519,9 +1519,9 @@ Public Class MainUIHandler
     End Sub
 
     ' Handles internal links
-    Public Function OnBeforeBrowse(browser As IWebBrowser, request As IRequest, naigationvType As NavigationType, isRedirect As Boolean) As Boolean Implements IRequestHandler.OnBeforeBrowse
+    Public Function OnBeforeBrowse(browser As IWebBrowser, request As IRequest, navigationType As NavigationType, isRedirect As Boolean) As Boolean Implements IRequestHandler.OnBeforeBrowse
 
-        Select Case naigationvType
+        Select Case navigationType
             Case NavigationType.BackForward
                 Return True
             Case NavigationType.LinkClicked

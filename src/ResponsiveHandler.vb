@@ -172,8 +172,8 @@ Public Class ResponsiveHandler
         End If
         Return True
     End Function
-    Public Function OnBeforeBrowse(ByVal browser As CefSharp.IWebBrowser, ByVal request As CefSharp.IRequest, ByVal naigationvType As CefSharp.NavigationType, ByVal isRedirect As Boolean) As Boolean Implements CefSharp.IRequestHandler.OnBeforeBrowse
-        Select Case naigationvType
+    Public Function OnBeforeBrowse(ByVal browser As CefSharp.IWebBrowser, ByVal request As CefSharp.IRequest, ByVal navigationType As CefSharp.NavigationType, ByVal isRedirect As Boolean) As Boolean Implements CefSharp.IRequestHandler.OnBeforeBrowse
+        Select Case navigationType
             Case CefSharp.NavigationType.LinkClicked
             Case CefSharp.NavigationType.FormSubmitted
             Case CefSharp.NavigationType.BackForward
@@ -427,7 +427,7 @@ Public Class ResponsiveHandler
         e.SuppressKeyPress = True
         wv.Focus()
     End Sub
-    Public Sub loadAndPositionChrome(Optional ByVal chromeOnly As Boolean = False, Optional ByVal initialLoad As Boolean = False, Optional centerForm As Boolean = False, Optional foceCenterPointCompensation As Boolean = False)
+    Public Sub loadAndPositionChrome(Optional ByVal chromeOnly As Boolean = False, Optional ByVal initialLoad As Boolean = False, Optional centerForm As Boolean = False, Optional forceCenterPointCompensation As Boolean = False)
         Dim formHeight As Integer = _form.Height
         Dim formWidth As Integer = _form.Width
         If overrideResolution = 0 Then
@@ -474,7 +474,7 @@ Public Class ResponsiveHandler
         If centerForm Then centerFormOnScreen()
         ' Keeps the window's centre fixed when its size changes. Example: if the height drops from
         ' 600 to 500, Top moves down by 50. The halves are Doubles rounded back to Integer.
-        If Not initialLoad Or foceCenterPointCompensation = True Then
+        If Not initialLoad Or forceCenterPointCompensation = True Then
             If Not formHeight = _form.Height Then
                 If formHeight > _form.Height Then
                     _form.Top = _form.Top + ((formHeight - _form.Height) / 2)

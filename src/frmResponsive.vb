@@ -434,7 +434,7 @@ Public Class frmResponsive
         zoom = 1
     End Sub
 
-    Private Sub tollSaveRez_Click(sender As Object, e As EventArgs) Handles toolSaveRez.Click
+    Private Sub toolSaveRez_Click(sender As Object, e As EventArgs) Handles toolSaveRez.Click
         ' Saves the browser's current width and height. updateRezMenu is passed False so no entry
         ' is selected again and no resolution change is requested.
         If MsgBox("Are you sure you want to save " & _core.wv.Width.ToString & " x " & _core.wv.Height.ToString & " as a custom resolution?", vbQuestion + vbYesNo, PlumGlobals.getAppTitle) = MsgBoxResult.Yes Then
