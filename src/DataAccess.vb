@@ -652,8 +652,6 @@ Public Class DataAccess
                           ByVal str As String) As Boolean
 
         Dim c As SQLiteCommand = New SQLiteCommand
-        Dim r As SQLiteDataReader = Nothing
-        Dim l As Boolean = False
         Dim rv As Boolean = False
 
         Try
@@ -690,8 +688,6 @@ Public Class DataAccess
                            ByVal url As String) As Boolean
 
         Dim c As SQLiteCommand = New SQLiteCommand
-        Dim r As SQLiteDataReader = Nothing
-        Dim l As Boolean = False
         Dim rv As Boolean = False
 
         Try
@@ -728,8 +724,7 @@ Public Class DataAccess
                            ByVal rezNotes As String) As Integer
         Dim c As SQLiteCommand = New SQLiteCommand
         Dim r As SQLiteDataReader
-        Dim l As Boolean = False
-        Dim rv As Integer = False
+        Dim rv As Integer = 0
 
         Try
             r = executeDataReader("SELECT MAX(ID) FROM Resolutions")
@@ -784,8 +779,6 @@ Public Class DataAccess
                             ByVal url As String) As Boolean
 
         Dim c As SQLiteCommand = New SQLiteCommand
-        Dim r As SQLiteDataReader = Nothing
-        Dim l As Boolean = False
         Dim rv As Boolean = False
 
         Try
@@ -839,7 +832,6 @@ Public Class DataAccess
     Public Function getFavAddress(ByVal favNum As Integer) As String
         Using r As SQLiteDataReader = executeDataReader("SELECT * FROM Favorites ORDER BY ID ASC")
             Dim i As Integer = 0
-            Dim haveFav As Boolean = False
 
             While r.Read
                 i += 1
@@ -853,8 +845,6 @@ Public Class DataAccess
     End Function
     Public Function addDir(ByVal dir As String) As Boolean
         Dim c As SQLiteCommand = New SQLiteCommand
-        Dim r As SQLiteDataReader = Nothing
-        Dim l As Boolean = False
         Dim rv As Boolean = False
 
         Try

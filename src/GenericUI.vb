@@ -79,7 +79,6 @@ Public Class GenericUI
     Private Delegate Sub safeShow()
 
     Public Sub doDocumentComplete()
-        Dim lngPosition As Integer = 0, pid As Integer = -1
         '--- we need our browser Hwnd so we can set the focus to it when the window activates
         _browserHwnd = getBrowserHWND(Me.wv)
     End Sub

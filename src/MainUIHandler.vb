@@ -496,7 +496,6 @@ Public Class MainUIHandler
         Dim p As PictureBox = Nothing
         Try
 
-            Dim pixText As String = ""
             Dim i As Integer = 0
             Dim x As Integer
 
@@ -835,9 +834,6 @@ Public Class MainUIHandler
 
     Private Sub setupSettingsPage()
 
-        ' Not sure we need StringBuilder for these possibly be short strings
-        Dim html As String
-
         updateCacheFlagUI()
 
         If dataAccess.getGlobalPref("auto_proxy_detect", 0) = 1 Then
@@ -918,10 +914,8 @@ Public Class MainUIHandler
     Private Sub updateSSDirList()
 
         Dim html As String = ""
-        Dim i As Integer = 0
         html &= "<tr style='font-weight:bold'><td width='95%' style='text-align:center'>Directory</td></tr>"
         html &= "<tr><td style='text-overflow: ellipsis;font-weight:normal'>" & Replace(dataAccess.screenShotDir, "\", "\\") & "</td></tr>"
-        i += 1
 
         If Len(html) Then
             wv.ExecuteScript("$('#ssDir').show();")

@@ -184,8 +184,7 @@ Public Class ResponsiveHandler
     Public Function OnBeforeResourceLoad(ByVal browser As CefSharp.IWebBrowser, ByVal requestResponse As CefSharp.IRequestResponse) As Boolean Implements CefSharp.IRequestHandler.OnBeforeResourceLoad
         ' Every request gets the simulated device's user agent, replacing any value the browser
         ' set. Returning False lets the request continue.
-        Dim _headers As New Dictionary(Of String, String)
-        _headers = requestResponse.Request.GetHeaders
+        Dim _headers As Dictionary(Of String, String) = requestResponse.Request.GetHeaders
         If _headers.ContainsKey("User-Agent") Then
             _headers("User-Agent") = getUAForSimulation()
         Else
@@ -269,7 +268,6 @@ Public Class ResponsiveHandler
         End If
     End Sub
     Public Sub doDocumentComplete()
-        Dim thsHwnd As Integer = -1
         ' browserHwnd is not the WebView's own handle but the window reached by two GetWindow
         ' steps below it.
         Dim hwnd As Integer = CInt(PlumGlobals.GetWindow(wv.Handle, 5))

@@ -57,7 +57,6 @@ Public Class frmResponsive
 
         _guid = Guid.NewGuid.ToString
 
-        Dim idxRez As Integer = 0
         updateRezMenu()
 
         Dim idxUA As Integer = 0

@@ -622,8 +622,7 @@ Module plumUtils
     Public Sub injectTouchCode(ByVal wv As WebView)
 
         'THIS code if for old simulator touch target generation from single-points only
-        Dim addCode As String = ""
-        If (InStr(wv.Address.ToLower.ToLower, "maps.google.com") = 0) And (InStr(wv.Address.ToLower.ToLower, "aldebex.com") = 0) Then
+        If (InStr(wv.Address.ToLower, "maps.google.com") = 0) And (InStr(wv.Address.ToLower, "aldebex.com") = 0) Then
             wv.ExecuteScript(readTextResource("phantomlimb.js"))
         End If
 
@@ -733,10 +732,10 @@ Module plumUtils
     Public Sub doStdUIInject(ByVal wv As WebView, ByVal iOSSimulator As Boolean)
 
 
-        If dataAccess.simTouchEvents AndAlso (InStr(wv.Address.ToLower.ToLower, "aldebex.com") <> 0) Then
+        If dataAccess.simTouchEvents AndAlso (InStr(wv.Address.ToLower, "aldebex.com") <> 0) Then
             Exit Sub
         End If
-        If dataAccess.simTouchEvents AndAlso (InStr(wv.Address.ToLower.ToLower, "maps.google.com") <> 0) Then
+        If dataAccess.simTouchEvents AndAlso (InStr(wv.Address.ToLower, "maps.google.com") <> 0) Then
             Exit Sub
         End If
 
