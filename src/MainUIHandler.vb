@@ -1436,15 +1436,15 @@ Public Class MainUIHandler
             Select Case deviceID
                 Case 4
                     uaID = 3
-                    initOrient = 1
+                    initOrient = simOrientation.simPortrait
 
                 Case 5
                     uaID = 2
-                    initOrient = 2
+                    initOrient = simOrientation.simLandscape
 
                 Case 6
                     uaID = 13
-                    initOrient = 1
+                    initOrient = simOrientation.simPortrait
                     dataAccess.ShowScrollBars = 0
                     dataAccess.ResponsiveRez = 14
             End Select

@@ -83,13 +83,13 @@ Module plumUtils
         If type = KeyType.RawKeyDown Then
 
 
-            If (code = 123) AndAlso (Not ctrl) AndAlso (Not alt) Then
+            If (code = Keys.F12) AndAlso (Not ctrl) AndAlso (Not alt) Then
                 f.showDeveloperTools()
                 Return (True)
             End If
             If (modifiers = 2) Or (modifiers = 1026) Then
                 'going to chrome
-                If (code = 66) Then
+                If (code = Keys.B) Then
                     'b for the button bar
                     f.toggleChrome()
                     Return (True)
@@ -97,7 +97,7 @@ Module plumUtils
             End If
             Select Case modifiers
                 Case 2, 1026, 3, 1027
-                    If (code >= 112) And (code <= 113) Then
+                    If (code >= Keys.F1) And (code <= Keys.F2) Then
                         'fn keys F1 - F2
                         If (ctrl) Then
                             For Each frm In My.Application.OpenForms
@@ -105,11 +105,11 @@ Module plumUtils
                                     With DirectCast(frm, ISimulator)
                                         If TypeOf frm Is iPhone Then
                                             Select Case (code)
-                                                Case 112 'f1 = iphone # 1
+                                                Case Keys.F1 'f1 = iphone # 1
                                                     If .deviceID <> 4 Then
                                                         .loadDev(4)
                                                     End If
-                                                Case 113 'f2 = iphone # 2
+                                                Case Keys.F2 'f2 = iphone # 2
                                                     If .deviceID <> 5 Then
                                                         .loadDev(5)
                                                     End If
@@ -121,12 +121,12 @@ Module plumUtils
                             f.focusWebView()
                         Else
                             Select Case (code)
-                                Case 112 'f1 = iphone # 1
+                                Case Keys.F1 'f1 = iphone # 1
                                     If f.deviceID <> 4 Then
                                         f.loadDev(4)
                                         f.focusWebView()
                                     End If
-                                Case 113 'f2 = iphone # 2
+                                Case Keys.F2 'f2 = iphone # 2
                                     If f.deviceID <> 5 Then
                                         f.loadDev(5)
                                         f.focusWebView()
@@ -139,8 +139,8 @@ Module plumUtils
             If (modifiers = 2) Or (modifiers = 3) Or (modifiers = 1026) Or (modifiers = 1027) Then
                 Dim incby As Double = 0.01
                 Select Case code
-                    Case 38, 40, 187
-                        If (code = 38) Then
+                    Case Keys.Up, Keys.Down, Keys.Oemplus
+                        If (code = Keys.Up) Then
                             If (ctrl) Then
                                 For Each frm In My.Application.OpenForms
                                     If TypeOf frm Is ISimulator Then
@@ -154,7 +154,7 @@ Module plumUtils
                             End If
                             Return (True)
                         End If
-                        If (code = 40) Then
+                        If (code = Keys.Down) Then
                             If (ctrl) Then
                                 For Each frm In My.Application.OpenForms
                                     If TypeOf frm Is ISimulator Then
@@ -168,7 +168,7 @@ Module plumUtils
                             End If
                             Return (True)
                         End If
-                        If (code = 187) Then
+                        If (code = Keys.Oemplus) Then
                             If (ctrl) Then
                                 For Each frm In My.Application.OpenForms
                                     If TypeOf frm Is ISimulator Then
@@ -187,16 +187,16 @@ Module plumUtils
             'handle favorites
             If (modifiers = 2) Or (modifiers = 3) Or (modifiers = 1026) Or (modifiers = 1027) Then
                 'if it is a numeric key
-                If (code >= 49) And (code <= 57) Then
+                If (code >= Keys.D1) And (code <= Keys.D9) Then
                     If (ctrl) Then
                         For Each frm In My.Application.OpenForms
                             If TypeOf frm Is ISimulator Then
-                                DirectCast(frm, ISimulator).loadFavorite(code - 48)
+                                DirectCast(frm, ISimulator).loadFavorite(code - Keys.D0)
                             End If
                         Next
                         f.focusWebView()
                     Else
-                        f.loadFavorite(code - 48)
+                        f.loadFavorite(code - Keys.D0)
                     End If
                     Return (True)
                 End If
@@ -205,11 +205,11 @@ Module plumUtils
 
             If (modifiers = 2) Or (modifiers = 3) Or (modifiers = 1026) Or (modifiers = 1027) Then
                 Select Case code
-                    Case 80   'p for a quick screenshot
+                    Case Keys.P   'p for a quick screenshot
                         If Not ctrl Then
                             f.saveQuickScreenShot()
                         End If
-                    Case 37, 39     'left/right arrows rotate
+                    Case Keys.Left, Keys.Right     'left/right arrows rotate
                         If (ctrl) Then
                             For Each frm In My.Application.OpenForms
                                 If TypeOf frm Is ISimulator Then
@@ -225,7 +225,7 @@ Module plumUtils
                         Return (True)
                 End Select
 
-            ElseIf (code = 116) Then
+            ElseIf (code = Keys.F5) Then
                 f.reload()
             End If
         End If
@@ -236,9 +236,9 @@ Module plumUtils
 
     Public Sub stdAddressBarKeyUp(ByVal formID As String, ByVal f As ISimulator, ByVal t As TextBox, ByVal e As KeyEventArgs)
         'handles stuff that is common address bar functionality
-        If ((e.KeyCode >= 48) And (e.KeyCode <= 57)) Then
+        If ((e.KeyCode >= Keys.D0) And (e.KeyCode <= Keys.D9)) Then
             If e.Control And e.Shift Then
-                f.loadFavorite(e.KeyCode - 48)
+                f.loadFavorite(e.KeyCode - Keys.D0)
             End If
         End If
 
